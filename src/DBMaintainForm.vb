@@ -1,0 +1,717 @@
+Option Strict Off
+Option Explicit On 
+Imports System.IO.Path
+Partial Public Class MainForm
+	Inherits System.Windows.Forms.Form
+
+	Private Const nodb As String = "NO DB"
+
+	Public Enum DbTypeEnum
+		dna
+		protein
+	End Enum
+
+	Private Sub mnuFileExportOne_Click( _
+	ByVal sender As System.Object,  _
+	ByVal e As System.EventArgs) _
+	Handles mnuFileExportOne.Click
+
+		SaveFileDialog1.Filter =  _
+			"CSV File (*.csv)|*.csv"
+		SaveFileDialog1.DefaultExt = "csv"
+		SaveFileDialog1.FilterIndex = 1
+		Try
+			If SaveFileDialog1.ShowDialog() _
+			 = DialogResult.OK Then
+				Dim filename As String = _
+							SaveFileDialog1.FileName
+				Dim sw As New System.IO.StreamWriter( _
+				filename)
+				Dim col As DataColumn
+				Dim row As DataRow
+				Dim line As System.Text.StringBuilder
+				line = New System.Text.StringBuilder("")
+				'write headings
+				line.Append("""")
+				line.Append("Query Desc")
+				line.Append("""")
+				line.Append(",")
+				For Each col In alignTable.Columns
+					line.Append("""")
+					line.Append(col.ColumnName)
+					line.Append("""")
+					line.Append(",")
+				Next
+				line.Remove(line.ToString.Length - 1, 1)
+				sw.WriteLine(line.ToString)
+
+				'write data lines
+				For Each row In alignTable.Rows
+					line = New System.Text.StringBuilder("")
+					line.Append("""")
+					line.Append(Qdesc)
+					line.Append("""")
+					line.Append(",")
+					For Each col In alignTable.Columns
+						'Add quot to
+						'ID, Accession, Descriptions column's data
+						If col.ColumnName = "ID" Or _
+						col.ColumnName = "Accession" Or _
+						col.ColumnName = "Definition" _
+						Then
+							line.Append("""")
+						End If
+						line.Append(row(col))
+						If col.ColumnName = "ID" Or _
+						col.ColumnName = "Accession" Or _
+						col.ColumnName = "Definition" _
+						Then
+							line.Append("""")
+						End If
+						line.Append(",")
+					Next
+					line.Remove(line.ToString.Length - 1, 1)
+					sw.WriteLine(line.ToString)
+				Next
+				sw.Close()
+			End If
+		Catch ex As Exception
+			MsgBox("Failed to export file" & vbCrLf & ex.Message, _
+				MsgBoxStyle.OKOnly + MsgBoxStyle.Critical, _
+				program_name)
+		End Try
+	End Sub
+
+	Private Sub mnuFileExportAll_Click( _
+	ByVal sender As System.Object,  _
+	ByVal e As System.EventArgs) _
+	Handles mnuFileExportAll.Click
+	
+		SaveFileDialog1.Filter =  _
+			"CSV File (*.csv)|*.csv"
+		SaveFileDialog1.DefaultExt = "csv"
+		SaveFileDialog1.FilterIndex = 1
+		Try
+			If SaveFileDialog1.ShowDialog() _
+			 = DialogResult.OK Then
+				Dim filename As String = _
+							SaveFileDialog1.FileName
+				Dim sw As New System.IO.StreamWriter( _
+				filename)
+				Dim col As DataColumn
+				Dim row As DataRow
+				Dim line As System.Text.StringBuilder
+				Dim pages As Integer = CountOutput()
+				Dim n As Integer
+				For n = 0 To pages - 1
+					SetupResults(n)
+					line = New System.Text.StringBuilder("")
+					'write headings
+					line.Append("""")
+					line.Append("Query Desc")
+					line.Append("""")
+					line.Append(",")
+					For Each col In alignTable.Columns
+						line.Append("""")
+						line.Append(col.ColumnName)
+						line.Append("""")
+						line.Append(",")
+					Next
+					line.Remove(line.ToString.Length - 1, 1)
+					sw.WriteLine(line.ToString)
+
+					'write data lines
+					For Each row In alignTable.Rows
+						line = New System.Text.StringBuilder("")
+						line.Append("""")
+						line.Append(Qdesc)
+						line.Append("""")
+						line.Append(",")
+						For Each col In alignTable.Columns
+							'Add quot to
+							'ID, Accession, Descriptions column's data
+							If col.ColumnName = "ID" Or _
+							col.ColumnName = "Accession" Or _
+							col.ColumnName = "Definition" _
+							Then
+								line.Append("""")
+							End If
+							line.Append(row(col))
+							If col.ColumnName = "ID" Or _
+							col.ColumnName = "Accession" Or _
+							col.ColumnName = "Definition" _
+							Then
+								line.Append("""")
+							End If
+							line.Append(",")
+						Next
+						line.Remove(line.ToString.Length - 1, 1)
+						sw.WriteLine(line.ToString)
+					Next
+				Next
+				sw.Close()
+				SetupResults(0)
+			End If
+		Catch ex As Exception
+			MsgBox("Failed to export file" & vbCrLf & ex.Message, _
+				MsgBoxStyle.OKOnly + MsgBoxStyle.Critical, _
+				program_name)
+		End Try
+	End Sub
+	Private Sub SetupResults(ByVal n As Integer)
+		If radNCBI.Checked Or radLocal.Checked Then
+			ReadNCBIXML(n)
+		ElseIf radEBIWU.Checked Then
+			ReadWUXML(n)
+		End If
+	End Sub
+
+	Private Sub ContextUndo_Click( _
+	ByVal sender As System.Object,  _
+	ByVal e As System.EventArgs) _
+	Handles ContextUndo.Click
+		If ActiveControl.Name = "tbxSeq" Then
+			Dim tbx As RichTextBox = ActiveControl
+			tbx.Undo()
+		End If
+	End Sub
+
+	Private Sub ContextCut_Click( _
+	ByVal sender As System.Object,  _
+	ByVal e As System.EventArgs) _
+	Handles ContextCut.Click
+		If ActiveControl.Name = "tbxSeq" Then
+			Dim tbx As RichTextBox = ActiveControl
+			tbx.Cut()
+		End If
+	End Sub
+
+	Private Sub ContextPaste_Click( _
+	ByVal sender As System.Object,  _
+	ByVal e As System.EventArgs) _
+	Handles ContextPaste.Click
+		If ActiveControl.Name = "tbxSeq" Then
+			Dim tbx As RichTextBox = ActiveControl
+			tbx.Paste()
+		End If
+	End Sub
+
+	Private Sub ContextSelectAll_Click( _
+	ByVal sender As System.Object,  _
+	ByVal e As System.EventArgs) _
+	Handles ContextSelectAll.Click
+		If ActiveControl.Name = "tbxSeq" Then
+			Dim tbx As RichTextBox = ActiveControl
+			tbx.SelectAll()
+		End If
+	End Sub
+
+	Private Sub ContextCopy_Click( _
+	ByVal sender As System.Object,  _
+	ByVal e As System.EventArgs) _
+	Handles ContextCopy.Click
+		If ActiveControl.Name = "tbxSeq" Then
+			Dim tbx As RichTextBox = ActiveControl
+			tbx.Copy()
+		End If
+	End Sub
+
+	Private Sub ContextDelete_Click( _
+	ByVal sender As System.Object,  _
+	ByVal e As System.EventArgs) _
+	Handles ContextDelete.Click
+		If ActiveControl.Name = "tbxSeq" Then
+			Dim tbx As RichTextBox = ActiveControl
+			tbx.Clear()
+		End If
+	End Sub
+
+	Private Sub radLocal_CheckedChanged( _
+	ByVal sender As System.Object, _
+	ByVal e As System.EventArgs) Handles radLocal.CheckedChanged
+		If radLocal.Checked And Not _
+				IO.File.Exists(LocalBlast) Then
+			radLocal.Checked = False
+			radNCBI.Checked = True
+			MsgBox(LocalBlast & _
+				" is not found." & vbCrLf & _
+				"Start Installer again to fix this problem.", _
+			MsgBoxStyle.OKOnly + _
+			MsgBoxStyle.Critical, _
+			program_name)
+			Exit Sub
+		End If
+		cbDbname_NCBI.Enabled = True
+		'get the value of dbname list for Local BLAST
+		CreateDBList()
+		'add dbname list for local Blast
+		cbDbname_NCBI.Items.Clear()
+		If radLocal.Checked Then
+			_localmachine = True
+			If db_org_type = DbTypeEnum.dna _
+			Then
+				If dnadbname_local(0) = nodb Then
+				Else
+					cbDbname_NCBI.Items.AddRange( _
+					dnadbname_local)
+				End If
+			Else
+				If proteindbname_local(0) = nodb Then
+				Else
+					cbDbname_NCBI.Items.AddRange( _
+					proteindbname_local)
+				End If
+			End If
+		Else
+			_localmachine = False
+			'add dbname list for NCBI Blast
+			If db_org_type = DbTypeEnum.dna _
+			Then
+				cbDbname_NCBI.Items.AddRange(dnadbname_NCBI)
+			Else
+				cbDbname_NCBI.Items.AddRange( _
+				proteindbname_NCBI)
+			End If
+		End If
+		cbDbnameOK()
+		EverChanged = True
+	End Sub
+	Private Sub cbDbnameOK()
+		If cbDbname_NCBI.Items.Count = 0 Then
+			cbDbname_NCBI.Visible = False
+			cbGeneticCode.Visible = False
+			Label2.Visible = False
+			Dim msg As String = _
+"No database for Local search found.  " & _
+"Download or Create database from Tools menu."
+			MsgBox(msg, _
+				MsgBoxStyle.OKOnly + MsgBoxStyle.Exclamation, _
+				program_name)
+			radLocal.Checked = False
+			radNCBI.Checked = True
+		Else
+			cbDbname_NCBI.Visible = True
+			cbDbname_NCBI.SelectedIndex = 0
+			If (radTblastx_NCBI.Checked Or _
+			radBlastx_NCBI.Checked) AndAlso Not _
+			radEBIWU.Checked Then
+				'for NCBI tblastx and blast
+				cbGeneticCode.Visible = True
+				Label2.Visible = True
+			End If
+		End If
+	End Sub
+
+	Private Sub CreateDBList()
+		Dim dnadbfiles() As String = _
+			IO.Directory.GetFiles( _
+			DB_directory, _
+			"*.nsq")
+		Dim p As String
+		Dim ix As Integer
+		Dim patn As String
+		Dim rep As String
+		Dim output As String
+		Dim dnapath As String
+
+		Dim proteindbfiles() As String = _
+			IO.Directory.GetFiles( _
+			DB_directory, _
+			"*.psq")
+		Dim proteinpath As String
+		If dnadbfiles.Length > 0 Then
+			ReDim dnadbname_local( _
+			dnadbfiles.Length - 1)
+			ix = 0
+			For Each p In dnadbfiles
+				'retrieve filename from the fullpath
+				patn = ".nsq$"
+				rep = ""
+				output = _
+				System.Text.RegularExpressions.Regex. _
+				Replace(p, patn, rep)
+				dnapath = _
+				output. _
+				Substring(output.LastIndexOf("\") + 1)
+				dnadbname_local(ix) = dnapath
+				ix += 1
+			Next
+		Else
+			dnadbname_local(0) = nodb
+		End If
+		'for Local protein DBs
+		If proteindbfiles.Length > 0 Then
+			ReDim proteindbname_local( _
+			proteindbfiles.Length - 1)
+			ix = 0
+			For Each p In proteindbfiles
+				'retrieve filename from the fullpath
+				patn = ".psq$"
+				rep = ""
+				output = _
+				System.Text.RegularExpressions.Regex. _
+				Replace(p, patn, rep)
+				proteinpath = _
+				output. _
+				Substring(output.LastIndexOf("\") + 1)
+				proteindbname_local(ix) = _
+				proteinpath
+				ix += 1
+			Next
+Else
+			proteindbname_local(0) = nodb
+		End If
+	End Sub
+
+	Private Sub mnuToolDBCreate_Click( _
+	ByVal sender As System.Object, _
+	ByVal e As System.EventArgs) _
+	Handles mnuToolDBCreate.Click
+		Dim f As New FormatdbForm
+		f.ShowDialog(Me)
+	End Sub
+
+	Private Sub mnuToolDBDownload_Click( _
+	ByVal sender As System.Object,  _
+	ByVal e As System.EventArgs) _
+	Handles mnuToolDBDownload.Click
+		Dim w As New DBDownloadForm
+		w.ShowDialog(Me)
+	End Sub
+
+	Private Sub mnuToolDBMaint_Click( _
+	ByVal sender As System.Object, _
+	ByVal e As System.EventArgs) _
+	Handles mnuToolDBMaint.Click
+		Dim m As New DBMaintainForm
+		m.ShowDialog(Me)
+	End Sub
+
+	Private Sub radNCBI_CheckedChanged( _
+ByVal sender As System.Object, _
+ByVal e As System.EventArgs) Handles radNCBI.CheckedChanged
+		If radNCBI.Checked Then
+			cbDbname_NCBI.Enabled = True
+			cbDbname_NCBI.Items.Clear()
+			If db_org_type = DbTypeEnum.dna _
+			Then
+				cbDbname_NCBI.Items.AddRange( _
+				dnadbname_NCBI)
+			Else
+				cbDbname_NCBI.Items.AddRange( _
+				proteindbname_NCBI)
+			End If
+			cbDbname_NCBI.SelectedIndex = 0
+			If radTblastx_NCBI.Checked Or _
+			radBlastx_NCBI.Checked Then
+				cbGeneticCode.Visible = True
+				Label2.Visible = True
+			End If
+		End If
+	End Sub
+
+	Private Sub radEBIWU_CheckedChanged( _
+	ByVal sender As System.Object,  _
+	ByVal e As System.EventArgs) _
+	Handles radEBIWU.CheckedChanged
+		If radEBIWU.Checked Then
+			cbDbname_NCBI.Enabled = True
+			cbDbname_NCBI.Items.Clear()
+			If db_org_type = DbTypeEnum.dna _
+			Then
+				cbDbname_NCBI.Items.AddRange( _
+				dnadbname_EBI)
+			Else
+				cbDbname_NCBI.Items.AddRange( _
+				proteindbname_EBI)
+			End If
+			cbDbname_NCBI.SelectedIndex = 0
+			cbGeneticCode.Visible = False
+			Label2.Visible = False
+		End If
+	End Sub
+
+	Public Delegate Sub DetectTimerDelegate(ByVal num As Integer)
+
+	Public Enum FastaTypeEnum
+		dna
+		protein
+		mixed
+		invalidchar
+	End Enum
+
+	Public Structure HighScoringPair
+		Public hitnum As Integer
+		Public hspnum As Integer
+		Public score As Single
+		Public evalue As Double
+		Public identity As Integer
+		Public Qfrom As Integer
+		Public Qto As Integer
+		Public Hfrom As Integer
+		Public Hto As Integer
+	End Structure
+
+	Public Delegate Sub RaiseErrDelegate(ByVal which As Integer, ByVal num As Integer)
+	Public Delegate Sub UpdateSBDelegate(ByVal which As Integer, ByVal num As Integer)
+	Public Delegate Sub UpdateSSDelegate(ByVal which As Integer, ByVal num As Integer)
+
+	Public Structure pageRange
+		Public fromthis As Integer
+		Public tothis As Integer
+	End Structure
+
+End Class
+'
+'Class for Task Manager
+'
+Public Class LocalTask
+	Inherits System.Windows.Forms.Control
+
+#Region "Public members"
+	Public Event RaiseErr(ByVal which As Integer, ByVal num As Integer)
+	Public Event UpdateSB(ByVal which As Integer, ByVal num As Integer)
+#End Region
+#Region "Private members"
+	'
+	'defines
+	'
+	Const ThreadSleepTime As Integer = 1000 '1 sec
+	Const ErrWaitTime As Integer = 1000     'for try again
+	Const errString As String = "ERROR"
+	'
+	'public members
+	'
+	Friend blastexe As String
+	Friend sbPostData As System.Text.StringBuilder
+	Friend jobdir As String
+	Friend bsjfile As String
+	Friend ridext As String
+	Friend outputext As String
+	Friend xmlext As String
+	Friend fastaext As String
+	Friend jobdir_rid As String
+	Friend jobdir_output As String
+	Friend jobdir_xml As String
+
+#End Region
+#Region "Local Task"
+	Public Sub LocalJob()
+		Dim proc As String
+		Dim n As Integer
+		Dim max As Integer
+		Dim ctr As Integer = 0
+		max = 0
+		RaiseEvent UpdateSB(1, max - 1)
+
+		n = Startup.BSForm.GetNextData
+		Do Until n < 0
+			Dim blast_options As String = " -i "
+			blast_options &= Chr(34)
+			blast_options &= jobdir
+			blast_options &= "\"
+			blast_options &= jobdir_rid
+			blast_options &= "\"
+			blast_options &= Convert.ToString(n)
+			blast_options &= fastaext
+			blast_options &= Chr(34)
+			blast_options &= " -o "
+			blast_options &= Chr(34)
+			blast_options &= jobdir
+			blast_options &= "\"
+			blast_options &= jobdir_output
+			blast_options &= "\"
+			blast_options &= Convert.ToString(n)
+			blast_options &= outputext
+			blast_options &= Chr(34)
+			blast_options &= " -x "
+			blast_options &= Chr(34)
+			blast_options &= jobdir
+			blast_options &= "\"
+			blast_options &= jobdir_xml
+			blast_options &= "\"
+			blast_options &= Convert.ToString(n)
+			blast_options &= xmlext
+			blast_options &= Chr(34)
+			Dim post_options As String = sbPostData.ToString
+			proc = blastexe & " " & post_options & blast_options
+			RaiseEvent UpdateSB(0, n)
+			Shell(proc, AppWinStyle.Hide, True)
+			RemoveData(n)
+			Startup.BSForm.IncFinished()
+			RaiseEvent UpdateSB(1, max)
+			n = Startup.BSForm.GetNextData
+		Loop
+		RaiseEvent UpdateSB(2, 1)
+	End Sub
+
+	Private Sub RemoveData(ByVal job As Integer)
+		Dim fastaname As String
+		fastaname = jobdir & "\" & _
+		jobdir_rid & _
+		"\" & _
+		Convert.ToString(job) & fastaext
+		IO.File.Delete(fastaname)
+	End Sub
+#End Region
+End Class
+
+Public Class LicenseKeyGen
+	Private keystr As String = "AE5PBQW8CUDZ2FSGTHVYJRK7M9N3X46"
+	Private start_2nd As String = "PEV2"
+	Private yearstr As String = "AE5PBQW8CUDZ2FSGTHVYJRK7M9N3X46"
+	Private monthstr As String = "AE5PBQW8CUDZ2FSGTHVYJRK7M9N3X46"
+	Private daystr As String = "6BUCYDS3E8FG7HJRKM5NPWQTVXZ2A496BUCYDS3E8FG7HJRKM5NPWQTVXZ2A49"
+
+	Public Function GetKey(ByVal PlusFlag As Boolean, _
+	ByVal email As String, ByVal serialstr As String, _
+	ByVal y As Integer, ByVal m As Integer, _
+	ByVal d As Integer) As String
+		Dim temp As Integer
+		Dim c1 As Char
+		Dim c2 As Char
+		Dim kt_month As Integer
+		Dim kt2 As Integer = 0
+		Dim kt_day As Integer
+		Dim total As Integer = 0
+		Dim i As Integer = 0
+		Dim key As String
+		Dim serialnum As Integer = Convert.ToInt16(serialstr)
+		Dim kt3 As Integer
+
+		email = email.ToUpper
+		Dim str1 As String = ""
+
+		str1 = yearstr(((y + m) + d) Mod 30) & _
+		yearstr(y - 2005) & _
+		monthstr(m - 1 + (y - 2005)) & _
+		daystr(d - 1 + (y - 2005))
+
+		Dim str2 As String = ""
+
+		kt_month = keystr.Length
+		temp = 0
+
+		Dim Ctmp2 As Integer
+
+		For Ctmp2 = 0 To start_2nd.Length - 1
+			temp = (keystr.IndexOf(start_2nd.Chars(Ctmp2)) + (temp * kt_month))
+		Next
+		Dim kt() As Integer
+		ReDim kt(3)
+
+		kt3 = serialnum + temp
+		Dim Ctmp3 As Integer
+
+		For Ctmp3 = 3 To 0 Step -1
+			kt(Ctmp3) = kt3 Mod kt_month
+			kt3 = kt3 \ kt_month
+		Next
+
+		Dim Ctmp4 As Integer
+
+		For Ctmp4 = 0 To 3
+			str2 = (str2 & keystr.Chars(kt(Ctmp4)))
+		Next
+
+		Dim str3 As String = ""
+
+		If (PlusFlag = False) Then
+			c1 = str1.Chars(0)
+			c2 = str1.Chars(1)
+		Else
+			c1 = str1.Chars(1)
+			c2 = str1.Chars(0)
+		End If
+
+		Dim Ctmp1 As Integer
+		For Ctmp1 = 0 To 3
+			Dim Ctmp5 As Integer
+			For Ctmp5 = 0 To email.Length-1
+				kt2 += (CType(Convert.ToInt16(c1) + Convert.ToInt16(email.Chars(Ctmp5)), Short))
+			Next
+			kt2 += Convert.ToInt16(c2)
+			str3 = (str3 & keystr.Chars(kt2 Mod keystr.Length))
+			c1 = keystr.Chars(kt2 Mod keystr.Length)
+		Next
+		key = String.Concat(New Object() {str1, "-", str2, "-", str3})
+		Return key
+	End Function
+End Class
+
+Public Class LicenseKeyDecode
+	Public Const trialFlag As String = "1"
+	Public Const invaliddate As String = "1970/01/01"
+	Private keystr As String = "AE5PBQW8CUDZ2FSGTHVYJRK7M9N3X46"
+	Private start_2nd As String = "PEV2"
+	Private yearstr As String = "AE5PBQW8CUDZ2FSGTHVYJRK7M9N3X46"
+	Private monthstr As String = "AE5PBQW8CUDZ2FSGTHVYJRK7M9N3X46"
+	Private daystr As String = "6BUCYDS3E8FG7HJRKM5NPWQTVXZ2A496BUCYDS3E8FG7HJRKM5NPWQTVXZ2A49"
+
+	Public Function Decode(ByVal PlusFlag As Boolean, _
+		ByVal key As String, ByVal email As String) As String
+		Dim c1 As Char
+		Dim c2 As Char
+		Dim z1 As Integer
+		Dim z2 As Integer
+		Dim z3 As Integer
+		Dim retval As String = invaliddate
+		Dim total As Integer = 0
+		Dim test As String
+		Dim y As Integer = Me.yearstr.IndexOf(key.Chars(1))
+		Dim year As Integer
+		If (y >= 0) Then
+			year = y + 2005
+		Else
+			Return retval
+		End If
+		Dim m As Integer = Me.monthstr.IndexOf(key.Chars(2))
+		Dim month As Integer
+		If (m >= 0) Then
+			month = (m + 1) - (year - 2005)
+		Else
+			Return retval
+		End If
+
+		Dim d As Integer = Me.daystr.IndexOf(key.Chars(3))
+		Dim day As Integer
+		If (d >= 0) Then
+			day = (d + 1) - (year - 2005)
+			If (day <= 0) Then
+				day = (Me.daystr.LastIndexOf(key.Chars(3)) + 1) - (year - 2005)
+			End If
+		Else
+			Return retval
+		End If
+		If key(0) = LicenseKeyDecode.trialFlag Then
+			Return year & "/" & month & "/" & day
+		End If
+
+		'license key
+		email = email.ToUpper
+		test = ""
+
+		If (PlusFlag = False) Then
+			c1 = key.Chars(0)
+			c2 = key.Chars(1)
+		Else
+			c1 = key.Chars(1)
+			c2 = key.Chars(0)
+		End If
+
+		Dim i As Integer
+		Dim j As Integer
+		For i = 0 To 3
+			For j = 0 To email.Length-1
+				total += (CType(Convert.ToInt16(c1) + Convert.ToInt16(email.Chars(j)), Short))
+			Next
+			total += Convert.ToInt16(c2)
+			test = (test & keystr.Chars(total Mod keystr.Length))
+			c1 = keystr.Chars(total Mod keystr.Length)
+		Next
+		If (test = key.Substring(10)) Then
+		 	retval = year & "/" & month & "/" & day
+		End If
+		Return retval
+	End Function
+End Class
