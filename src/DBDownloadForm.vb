@@ -355,4 +355,8 @@ Partial Public Class DBDownloadForm
         End If
     End Sub
 
+    Private Sub btnDownload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Throw New NotImplementedException("issue 7")
+    End Sub
+
 End Class

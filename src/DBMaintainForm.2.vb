@@ -2,7 +2,7 @@ Option Strict On
 ''' <summary>
 ''' Deletes a local sequence database together with every companion file sharing its base name.
 ''' </summary>
-Public Class DBMaintainForm
+Partial Public Class DBMaintainForm
     Inherits System.Windows.Forms.Form
 
 #Region " Windows フォーム デザイナで生成されたコード "

@@ -560,7 +560,7 @@ Public Class LicenseKeyGen
 	Private keystr As String = "AE5PBQW8CUDZ2FSGTHVYJRK7M9N3X46"
 	Private start_2nd As String = "PEV2"
 	Private yearstr As String = "AE5PBQW8CUDZ2FSGTHVYJRK7M9N3X46"
-	Private monthstr As String = "AE5PBQW8CUDZ2FSGTHVYJRK7M9N3X46"
+	Private monthstr As String = "AE5PBQW8CUDZ2FSGTHVYJRK7M9N3X46AE5PBQW8CUDZ2FSGTHVYJRK7M9N3X46"
 	Private daystr As String = "6BUCYDS3E8FG7HJRKM5NPWQTVXZ2A496BUCYDS3E8FG7HJRKM5NPWQTVXZ2A49"
 
 	Public Function GetKey(ByVal PlusFlag As Boolean, _
@@ -645,7 +645,7 @@ Public Class LicenseKeyDecode
 	Private keystr As String = "AE5PBQW8CUDZ2FSGTHVYJRK7M9N3X46"
 	Private start_2nd As String = "PEV2"
 	Private yearstr As String = "AE5PBQW8CUDZ2FSGTHVYJRK7M9N3X46"
-	Private monthstr As String = "AE5PBQW8CUDZ2FSGTHVYJRK7M9N3X46"
+	Private monthstr As String = "AE5PBQW8CUDZ2FSGTHVYJRK7M9N3X46AE5PBQW8CUDZ2FSGTHVYJRK7M9N3X46"
 	Private daystr As String = "6BUCYDS3E8FG7HJRKM5NPWQTVXZ2A496BUCYDS3E8FG7HJRKM5NPWQTVXZ2A49"
 
 	Public Function Decode(ByVal PlusFlag As Boolean, _
@@ -669,6 +669,9 @@ Public Class LicenseKeyDecode
 		Dim month As Integer
 		If (m >= 0) Then
 			month = (m + 1) - (year - 2005)
+			If (month <= 0) Then
+				month = (Me.monthstr.LastIndexOf(key.Chars(2)) + 1) - (year - 2005)
+			End If
 		Else
 			Return retval
 		End If

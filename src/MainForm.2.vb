@@ -26,7 +26,7 @@ Partial Public Class MainForm
     Dim LocalBlastData As String = _
         Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + "\BlastStation2\data"
     Dim LocalBlast As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + "\BlastStation2\blastall-bs.exe"
-    Dim FormatDB As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + "\BlastStation2\formatdb.exe"
+    Friend FormatDB As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + "\BlastStation2\formatdb.exe"
     Dim FormatDBLog As String = "formatdb.log"
 
     ''' <summary>
@@ -47,7 +47,7 @@ Partial Public Class MainForm
     ''' The leading backslash lets this be appended straight onto a folder path that has no trailing
     ''' separator.
     ''' </summary>
-    Dim gotodbbat As String = "\gotodb.bat"
+    Friend gotodbbat As String = "\gotodb.bat"
 #End Region
 #End Region
 
@@ -124,7 +124,7 @@ Partial Public Class MainForm
     Dim _maxQueue As Integer = 3
     Dim _subfrom As Int32 = 0
     Dim _subto As Int32 = 0
-    Dim _limit As Int32 = default_limit
+    Dim _limit As String = default_limit
     Dim _expect As Double = default_expect
     Dim _wordsize As Int32 = default_wordsize_dna
     Dim _matrix As String = default_matrix
@@ -134,13 +134,13 @@ Partial Public Class MainForm
     Dim _localmachine As Boolean = False
 
     ' parameters for EBI search
-    Dim _Matrix_EBI As Integer = default_DNAMatrix
-    Dim _Strand_EBI As Integer = default_DNAStrand
-    Dim _Filter_EBI As Integer = default_DNAFilter
+    Dim _Matrix_EBI As String = default_DNAMatrix
+    Dim _Strand_EBI As String = default_DNAStrand
+    Dim _Filter_EBI As String = default_DNAFilter
     Dim _Exp_EBI As Integer = 10
-    Dim _Viewfilter_EBI As Integer = default_viewfilter
-    Dim _Sensitibity_EBI As Integer = default_sensitibity
-    Dim _Stats_EBI As Int32 = default_stats
+    Dim _Viewfilter_EBI As String = default_viewfilter
+    Dim _Sensitibity_EBI As String = default_sensitibity
+    Dim _Stats_EBI As String = default_stats
     Dim _Topcombo_EBI As Int32 = 1
     Dim _Scores_EBI As Int32 = default_scores
     Dim _Align_EBI As Int32 = 50
@@ -421,4 +421,36 @@ Partial Public Class MainForm
         End If
         MyBase.Dispose(disposing)
     End Sub
+    Public Function GetNextData() As Integer
+        Throw New NotImplementedException("issue 5")
+    End Function
+
+    Public Sub IncFinished()
+        Throw New NotImplementedException("issue 5")
+    End Sub
+
+    Public Sub IncErrors()
+        Throw New NotImplementedException("issue 5")
+    End Sub
+
+    Private Sub UpdateStatusBar(ByVal which As Integer, ByVal num As Integer)
+        Throw New NotImplementedException("issue 5")
+    End Sub
+
+    Private Sub ErrorinThread(ByVal which As Integer, ByVal num As Integer)
+        Throw New NotImplementedException("issue 5")
+    End Sub
+
+    Private Sub UpdateSavingStatus(ByVal which As Integer, ByVal num As Integer)
+        Throw New NotImplementedException("issue 5")
+    End Sub
+
+    Private Sub DetectCongestion(ByVal num As Integer)
+        Throw New NotImplementedException("issue 5")
+    End Sub
+
+    Private Sub DetectTimerEvent(ByVal sender As Object, ByVal e As EventArgs)
+        Throw New NotImplementedException("issue 5")
+    End Sub
+
 End Class

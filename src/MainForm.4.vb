@@ -13,4 +13,20 @@ Partial Public Class MainForm
     Inherits System.Windows.Forms.Form
 
 
+    Private Function CountOutput() As Integer
+        Throw New NotImplementedException("issue 6")
+    End Function
+
+    Private Sub ReadNCBIXML(ByVal n As Integer)
+        Throw New NotImplementedException("issue 6")
+    End Sub
+
+    Private Sub ReadWUXML(ByVal n As Integer)
+        Throw New NotImplementedException("issue 6")
+    End Sub
+
+    Private Function GetbarColor(ByVal identity As Integer) As Brush
+        Throw New NotImplementedException("issue 6")
+    End Function
+
 End Class

@@ -313,6 +313,7 @@ Public Class MainForm
 
         '2007.10.22  Ver2.28
         Call CreateBSDir()
+        Call RemoveRegister()
 
         ' NewJob resets the counters and the UI before any job named on the command line is
         ' opened.
@@ -321,7 +322,6 @@ Public Class MainForm
         'バージョンアップ・バグ対応
         Dim scfont As System.Drawing.Font = New System.Drawing.Font(fastaFontface, fastaFontsize)
         tbxSeq.Font = scfont
-        scfont.Dispose()
 
         '20071204 bug
         Dim args As String()
@@ -920,5 +920,37 @@ Public Class MainForm
             End If
         End With
     End Sub
+
+    Private Sub ValidateFasta()
+        Throw New NotImplementedException("issue 3")
+    End Sub
+
+    Private Sub SetProgram()
+        Throw New NotImplementedException("issue 3")
+    End Sub
+
+    Private Function SaveJob() As Boolean
+        Throw New NotImplementedException("issue 3")
+    End Function
+
+    Private Function SaveJobFiles() As Boolean
+        Throw New NotImplementedException("issue 3")
+    End Function
+
+    Private Sub OpenIt(ByVal filename As String)
+        Throw New NotImplementedException("issue 3")
+    End Sub
+
+    Private Sub SetParam(ByVal line As String)
+        Throw New NotImplementedException("issue 3")
+    End Sub
+
+    Private Sub ClearResults()
+        Throw New NotImplementedException("issue 3")
+    End Sub
+
+    Private Function TrimRecentJobPath(ByVal n As Integer, ByVal path As String) As String
+        Throw New NotImplementedException("issue 3")
+    End Function
 
 End Class

@@ -633,7 +633,7 @@ Partial Public Class MainForm
         v_code = False
         decode = New LicenseKeyDecode
         eval_key = decode.Decode(False, code, email)
-        If code <> "1970/01/01" Then
+        If eval_key <> "1970/01/01" Then
             v_code = True
 
         End If
@@ -648,7 +648,7 @@ Partial Public Class MainForm
         r_code = False
         decode = New LicenseKeyDecode
         eval_key = decode.Decode(False, code, email)
-        If code <> "1970/01/01" And code(0) <> "1" Then
+        If eval_key <> "1970/01/01" And code(0) <> "1" Then
             r_code = True
         End If
         Return r_code

@@ -12,7 +12,6 @@ Partial Public Class MainForm
     Private components As System.ComponentModel.IContainer
 
     Friend WithEvents mnuHelpContents As System.Windows.Forms.MenuItem
-    Friend WithEvents docToPrint As System.Drawing.Printing.PrintDocument
     Friend WithEvents mnuToolbarOpenFile As System.Windows.Forms.MenuItem
     Friend WithEvents mnuToolbarOpenJob As System.Windows.Forms.MenuItem
     Friend WithEvents radEBIWU As System.Windows.Forms.RadioButton

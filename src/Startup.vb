@@ -102,8 +102,8 @@ Module Startup
                     If RenewForm.ShowDialog = DialogResult.OK Then
                         regkey = Registry.CurrentUser.CreateSubKey("Software\BraviRa\BlastStation2\License")
                         email = regkey.GetValue("Email", "")
-                        If validate(LTrim(RTrim(RegForm.txtLicense.Text)), email) = True Then
-                            regkey.SetValue("Code", LTrim(RTrim(RegForm.txtLicense.Text)))
+                        If validate(LTrim(RTrim(RenewForm.txtLicense.Text)), email) = True Then
+                            regkey.SetValue("Code", LTrim(RTrim(RenewForm.txtLicense.Text)))
                             regkey.Close()
                             nosplash = False
                         End If
@@ -116,8 +116,8 @@ Module Startup
                     If RenewForm.ShowDialog = DialogResult.OK Then
                         regkey = Registry.CurrentUser.CreateSubKey("Software\BraviRa\BlastStation2\License")
                         email = regkey.GetValue("Email", "")
-                        If validate(LTrim(RTrim(RegForm.txtLicense.Text)), email) = True Then
-                            regkey.SetValue("Code", LTrim(RTrim(RegForm.txtLicense.Text)))
+                        If validate(LTrim(RTrim(RenewForm.txtLicense.Text)), email) = True Then
+                            regkey.SetValue("Code", LTrim(RTrim(RenewForm.txtLicense.Text)))
                             regkey.Close()
                             nosplash = False
                         End If

@@ -1,0 +1,80 @@
+Imports System.Reflection
+
+''' <summary>
+''' Answers the program's modal dialogs from a WinForms timer, in the order the steps were given,
+''' as a user would. A dialog that no step expects is closed after the time limit, so a test fails
+''' instead of hanging.
+''' </summary>
+Public Class Driver
+    Implements IDisposable
+
+    Private ReadOnly steps As New List(Of KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form)))
+    Private WithEvents ticker As New Timer With {.Interval = 100}
+    Private ReadOnly started As DateTime = DateTime.Now
+    Public ReadOnly Messages As New List(Of String)
+    Public LimitSeconds As Integer = 120
+
+    Public Sub New()
+        ticker.Start()
+    End Sub
+
+    ''' <summary>Runs action on the next shown form of type T.</summary>
+    Public Function [On](Of T As Form)(ByVal action As Action(Of T)) As Driver
+        steps.Add(New KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form))(
+            Function(f) TypeOf f Is T, Sub(f) action(CType(f, T))))
+        Return Me
+    End Function
+
+    ''' <summary>Closes the next message box whose text holds part with the given answer.</summary>
+    Public Function Answer(ByVal part As String, ByVal result As DialogResult) As Driver
+        steps.Add(New KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form))(
+            Function(f) MessageText(f) IsNot Nothing AndAlso MessageText(f).Contains(part),
+            Sub(f) f.DialogResult = result))
+        Return Me
+    End Function
+
+    ''' <summary>The text of a message box, Nothing for any other form.</summary>
+    Public Shared Function MessageText(ByVal f As Form) As String
+        Dim field As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+        If field Is Nothing Then Return Nothing
+        Return CStr(field.GetValue(f))
+    End Function
+
+    Public ReadOnly Property Done As Boolean
+        Get
+            Return steps.Count = 0
+        End Get
+    End Property
+
+    Private Sub ticker_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles ticker.Tick
+        Dim shown As New List(Of Form)
+        For Each f As Form In Application.OpenForms
+            If f.Visible Then shown.Add(f)
+        Next
+        For Each f As Form In shown
+            Dim text As String = MessageText(f)
+            If text IsNot Nothing AndAlso Not Messages.Contains(text) Then Messages.Add(text)
+        Next
+        If steps.Count > 0 Then
+            For i As Integer = shown.Count - 1 To 0 Step -1
+                If steps(0).Key(shown(i)) Then
+                    Dim act As Action(Of Form) = steps(0).Value
+                    steps.RemoveAt(0)
+                    ' Run after this tick, so a dialog the action opens gets its own ticks.
+                    shown(i).BeginInvoke(act, shown(i))
+                    Return
+                End If
+            Next
+        End If
+        If (DateTime.Now - started).TotalSeconds > LimitSeconds Then
+            For Each f As Form In shown
+                If f.Modal Then f.DialogResult = DialogResult.Cancel Else f.Close()
+            Next
+        End If
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        ticker.Stop()
+        ticker.Dispose()
+    End Sub
+End Class

@@ -1,0 +1,59 @@
+Imports Microsoft.Win32
+
+Public Class StartupTests
+
+    <Fact>
+    Public Sub FirstStartGivesFourteenDayTrialAndMainWindow()
+        Dim reminder As String = Nothing
+        Dim tab As String = Nothing
+        Using d As New Driver
+            d.On(Of ReminderForm)(Sub(f)
+                                      reminder = f.lblReminder.Text
+                                      f.btnTry.PerformClick()
+                                  End Sub)
+            d.Answer("Start anyway?", DialogResult.Yes)
+            d.On(Of MainForm)(Sub(f)
+                                  tab = f.TabControl1.SelectedTab.Text
+                                  f.Close()
+                              End Sub)
+            Startup.Main(New String() {})
+            Assert.True(d.Done, String.Join(" | ", d.Messages))
+        End Using
+        Assert.Contains("free for 14 days", reminder)
+        Assert.Equal("Data Input", tab)
+        Dim key As RegistryKey = Registry.CurrentUser.OpenSubKey(MainForm.license_registry)
+        Dim code As String = CStr(key.GetValue("Code"))
+        Assert.Equal("1"c, code(0))
+        Dim ends As String = New LicenseKeyDecode().Decode(False, code, CStr(key.GetValue("Email")))
+        Assert.Equal(DateTime.Now.AddDays(14).ToString("yyyy/M/d"), ends)
+    End Sub
+
+    <Fact>
+    Public Sub MadeUpKeyLeavesTrialInPlace()
+        Dim register As Action(Of RegisterForm) = Sub(f)
+                                                      f.txtName.Text = "A User"
+                                                      f.txtEmail.Text = "user@example.org"
+                                                      f.txtLicense.Text = "ABCD-EFGH-JKLM"
+                                                      f.btnOK.PerformClick()
+                                                  End Sub
+        Dim helpShown As Boolean = False
+        Using d As New Driver
+            d.On(Of ReminderForm)(Sub(f) f.btnRegister.PerformClick())
+            d.On(register)
+            d.Answer("Start anyway?", DialogResult.Yes)
+            d.On(Of MainForm)(Sub(f)
+                                  helpShown = f.HelpMenuItem.MenuItems.Contains(f.mnuHelpRegister)
+                                  f.mnuHelpRegister.PerformClick()
+                              End Sub)
+            d.On(register)
+            d.On(Of MainForm)(Sub(f) f.Close())
+            Startup.Main(New String() {})
+            Assert.True(d.Done, String.Join(" | ", d.Messages))
+        End Using
+        Assert.True(helpShown)
+        Dim key As RegistryKey = Registry.CurrentUser.OpenSubKey(MainForm.license_registry)
+        Assert.Equal("1"c, CStr(key.GetValue("Code"))(0))
+        Assert.Equal("", CStr(key.GetValue("User")))
+    End Sub
+
+End Class
