@@ -392,6 +392,7 @@ ByVal sender As System.Object, _
 ByVal e As System.EventArgs) Handles radNCBI.CheckedChanged
 		If radNCBI.Checked Then
 			cbDbname_NCBI.Enabled = True
+			cbDbname_NCBI.Visible = True
 			cbDbname_NCBI.Items.Clear()
 			If db_org_type = DbTypeEnum.dna _
 			Then

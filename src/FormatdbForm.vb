@@ -143,8 +143,8 @@ Public Class FormatdbForm
     ''' Keeps the first three characters plus "...", then drops leading folders until the tail fits
     ''' 50 minus 6 characters or no separator is left; a long bare file name stays over 50.
     ''' </summary>
-    Private Function TrimPath(ByVal path As String) As String
-        If path.Length > menuWidth Then
+    Friend Shared Function TrimPath(ByVal path As String, Optional ByVal width As Integer = menuWidth) As String
+        If path.Length > width Then
             TrimPath = path.Substring(0, 3) + "..."
             Dim Str As String = path.Substring(3)
             Do
@@ -152,7 +152,7 @@ Public Class FormatdbForm
                 Dim pos As Integer = Str.IndexOf("\", 1)
                 If pos = -1 Then Exit Do
                 Str = Str.Substring(pos)
-            Loop While Str.Length > menuWidth - TrimPath.Length
+            Loop While Str.Length > width - TrimPath.Length
             TrimPath += Str
         Else
             TrimPath = path

@@ -195,6 +195,11 @@ Partial Public Class MainForm
         End If
         pMainFormSize = New Size(pMainFormW, pMainFormH)
         Me.Size = pMainFormSize
+        ' A size saved at closing is in screen pixels already; Load puts it back after the
+        ' form's font scaling.
+        If Not property_regkey Is Nothing AndAlso Not property_regkey.GetValue("MainFormW") Is Nothing Then
+            savedSize = pMainFormSize
+        End If
 
         If Not property_regkey Is Nothing Then
             pGraphH = CType(property_regkey.GetValue("pnlGraphH", _

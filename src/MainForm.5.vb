@@ -301,6 +301,7 @@ Public Class MainForm
 
     Private Sub ParentForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'BlastStation2
+        If Not savedSize.IsEmpty Then Me.Size = savedSize
 
         'Start of MutexModule
         _mutex = New Mutex(False, mutexAppName)
@@ -442,6 +443,9 @@ Public Class MainForm
     Private Sub mnuFileExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileExit.Click
         If EverChanged And tbxSeq.TextLength > 0 Then
             Dim ans As Integer = AskSave()
+            If ans = vbCancel Then Exit Sub
+            ' Answered here, so Closing does not ask again.
+            EverChanged = False
         End If
 
         'End Window
@@ -756,89 +760,7 @@ Public Class MainForm
             For Count As Integer = 0 To itemkeys.Count - 1
                 itemvalue = itemvalues(Count).InnerText
                 itemkey = itemkeys(Count).InnerText
-                If itemkey = bsj_keys(0) Then
-                    jobname = itemvalue
-
-                ElseIf itemkey = bsj_keys(1) Then
-                    bsjdirDirectory = itemvalue
-
-                ElseIf itemkey = bsj_keys(2) Then
-                    programinJob = itemvalue
-                    SetProgram()
-                ElseIf itemkey = bsj_keys(3) Then
-                    ' LocalDB is kept here so the "Local" branch of key 14 can restore it. This
-                    ' only works when key 3 comes before key 14 in the file.
-                    cbDbname_NCBI.SelectedItem = itemvalue
-                    LocalDB = itemvalue
-                ElseIf itemkey = bsj_keys(4) Then
-                    If itemvalue <> "" Then
-                        cbGeneticCode.SelectedItem = itemvalue
-                    End If
-                ElseIf itemkey = bsj_keys(5) Then
-                    ' Numeric fields take the text through implicit conversion. Non-numeric text
-                    ' throws, and the keys after it are left unread, while values already assigned
-                    ' stay in place.
-                    _subfrom = itemvalue
-                ElseIf itemkey = bsj_keys(6) Then
-                    _subto = itemvalue
-                ElseIf itemkey = bsj_keys(7) Then
-                    _limit = itemvalue
-                ElseIf itemkey = bsj_keys(8) Then
-                    If itemvalue = "L" Then
-                        ' Only the value "L" turns the filter on. Any other text turns it off.
-                        _filter = 1
-                    Else
-                        _filter = 0
-                    End If
-                ElseIf itemkey = bsj_keys(9) Then
-                    _expect = itemvalue
-                ElseIf itemkey = bsj_keys(10) Then
-                    _wordsize = itemvalue
-                ElseIf itemkey = bsj_keys(default_wordsize_dna) Then
-                    _matrix = itemvalue
-                ElseIf itemkey = bsj_keys(12) Then
-                    _gapcosts = itemvalue
-                ElseIf itemkey = bsj_keys(13) Then
-                    _addoption = itemvalue
-                ElseIf itemkey = bsj_keys(14) Then
-                    ' A value other than these three leaves the current database source unchanged.
-                    If itemvalue = "Local" Then
-                        radLocal.Checked = True
-                        cbDbname_NCBI.SelectedItem = LocalDB
-                    ElseIf itemvalue = "NCBI" Then
-                        radNCBI.Checked = True
-                    ElseIf itemvalue = "EBI:WU-Blast2" Then
-                        radEBIWU.Checked = True
-                    End If
-                ElseIf itemkey = bsj_keys(colorbarwidth) Then
-                    If itemvalue = statusCompleted Then
-                        '2007.11.20 For publishing
-                        TabControl1.TabPages.Add(tpResults)
-                        jobCompleted = True
-                        num_output = CountOutput()
-                    End If
-                    '2010.07.22 CHANGED FOR EBI-BLAST
-                ElseIf itemkey = bsjEBI_keys(4) Then
-                    _Matrix_EBI = itemvalue
-                ElseIf itemkey = bsjEBI_keys(5) Then
-                    _Strand_EBI = itemvalue
-                ElseIf itemkey = bsjEBI_keys(6) Then
-                    _Filter_EBI = itemvalue
-                ElseIf itemkey = bsjEBI_keys(7) Then
-                    _Exp_EBI = itemvalue
-                ElseIf itemkey = bsjEBI_keys(8) Then
-                    _Viewfilter_EBI = itemvalue
-                ElseIf itemkey = bsjEBI_keys(9) Then
-                    _Sensitibity_EBI = itemvalue
-                ElseIf itemkey = bsjEBI_keys(10) Then
-                    _Stats_EBI = itemvalue
-                ElseIf itemkey = bsjEBI_keys(default_wordsize_dna) Then
-                    _Topcombo_EBI = itemvalue
-                ElseIf itemkey = bsjEBI_keys(12) Then
-                    _Scores_EBI = itemvalue
-                ElseIf itemkey = bsjEBI_keys(13) Then
-                    _Align_EBI = itemvalue
-                End If
+                SetJobItem(itemkey, itemvalue)
             Next
             ' Success depends on jobname being non-empty after the scan.
             If jobname <> "" Then
@@ -848,6 +770,96 @@ Public Class MainForm
             MsgBox("Failed to read BSP file" & vbCrLf & ex.Message, , program_name)
         End Try
     End Function
+
+    ''' <summary>
+    ''' Takes one key and value of a job file (.bsp, or a key=value line of an older .bsj).
+    ''' </summary>
+    Private Sub SetJobItem(ByVal itemkey As String, ByVal itemvalue As String)
+        If itemkey = bsj_keys(0) Then
+            jobname = itemvalue
+
+        ElseIf itemkey = bsj_keys(1) Then
+            bsjdirDirectory = itemvalue
+
+        ElseIf itemkey = bsj_keys(2) Then
+            programinJob = itemvalue
+            SetProgram()
+        ElseIf itemkey = bsj_keys(3) Then
+            ' LocalDB is kept here so the "Local" and EBI branches of key 14, which refill the
+            ' list, can restore it. This only works when key 3 comes before key 14 in the file.
+            cbDbname_NCBI.SelectedItem = itemvalue
+            LocalDB = itemvalue
+        ElseIf itemkey = bsj_keys(4) Then
+            If itemvalue <> "" Then
+                cbGeneticCode.SelectedItem = itemvalue
+            End If
+        ElseIf itemkey = bsj_keys(5) Then
+            ' Numeric fields take the text through implicit conversion. Non-numeric text
+            ' throws, and the keys after it are left unread, while values already assigned
+            ' stay in place.
+            _subfrom = itemvalue
+        ElseIf itemkey = bsj_keys(6) Then
+            _subto = itemvalue
+        ElseIf itemkey = bsj_keys(7) Then
+            _limit = itemvalue
+        ElseIf itemkey = bsj_keys(8) Then
+            If itemvalue = "L" Then
+                ' Only the value "L" turns the filter on. Any other text turns it off.
+                _filter = 1
+            Else
+                _filter = 0
+            End If
+        ElseIf itemkey = bsj_keys(9) Then
+            _expect = itemvalue
+        ElseIf itemkey = bsj_keys(10) Then
+            _wordsize = itemvalue
+        ElseIf itemkey = bsj_keys(default_wordsize_dna) Then
+            _matrix = itemvalue
+        ElseIf itemkey = bsj_keys(12) Then
+            _gapcosts = itemvalue
+        ElseIf itemkey = bsj_keys(13) Then
+            _addoption = itemvalue
+        ElseIf itemkey = bsj_keys(14) Then
+            ' A value other than these three leaves the current database source unchanged.
+            If itemvalue = "Local" Then
+                radLocal.Checked = True
+                cbDbname_NCBI.SelectedItem = LocalDB
+            ElseIf itemvalue = "NCBI" Then
+                radNCBI.Checked = True
+            ElseIf itemvalue = "EBI:WU-Blast2" Then
+                radEBIWU.Checked = True
+                cbDbname_NCBI.SelectedItem = LocalDB
+            End If
+        ElseIf itemkey = bsj_keys(colorbarwidth) Then
+            If itemvalue = statusCompleted Then
+                '2007.11.20 For publishing
+                TabControl1.TabPages.Add(tpResults)
+                jobCompleted = True
+                num_output = CountOutput()
+            End If
+            '2010.07.22 CHANGED FOR EBI-BLAST
+        ElseIf itemkey = bsjEBI_keys(4) Then
+            _Matrix_EBI = itemvalue
+        ElseIf itemkey = bsjEBI_keys(5) Then
+            _Strand_EBI = itemvalue
+        ElseIf itemkey = bsjEBI_keys(7) Then
+            _Filter_EBI = itemvalue
+        ElseIf itemkey = bsjEBI_keys(6) Then
+            _Exp_EBI = itemvalue
+        ElseIf itemkey = bsjEBI_keys(8) Then
+            _Viewfilter_EBI = itemvalue
+        ElseIf itemkey = bsjEBI_keys(9) Then
+            _Sensitibity_EBI = itemvalue
+        ElseIf itemkey = bsjEBI_keys(10) Then
+            _Stats_EBI = itemvalue
+        ElseIf itemkey = bsjEBI_keys(default_wordsize_dna) Then
+            _Topcombo_EBI = itemvalue
+        ElseIf itemkey = bsjEBI_keys(12) Then
+            _Scores_EBI = itemvalue
+        ElseIf itemkey = bsjEBI_keys(13) Then
+            _Align_EBI = itemvalue
+        End If
+    End Sub
 
     Private Function Openbsj() As Boolean
         Openbsj = False
@@ -900,7 +912,8 @@ Public Class MainForm
             If .ShowDialog() = DialogResult.OK Then
                 ' strFilename must be set before SetRootDirectory and GetJobname, which both read
                 ' it.
-                strFilename = .FileName
+                ' Mono's dialogs give "/" paths; the job code splits paths at "".
+                strFilename = .FileName.Replace("/", "\")
                 Call SetRootDirectory()
                 jobname = GetJobname()
 
@@ -921,36 +934,381 @@ Public Class MainForm
         End With
     End Sub
 
+    Private savedSize As Size
+
+    Private Sub tbxSeq_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbxSeq.TextChanged
+        EverChanged = True
+        ValidateFasta()
+    End Sub
+
+    Private Sub cbDbname_NCBI_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) _
+        Handles cbDbname_NCBI.SelectedIndexChanged, cbGeneticCode.SelectedIndexChanged
+        EverChanged = True
+    End Sub
+
+    ''' <summary>
+    ''' Sorts the queries of tbxSeq (a query starts at a "&gt;" line; text before the first one is a
+    ''' query too) into DNA and protein, enables the programs and Submit that fit, and tells once
+    ''' when the data turns mixed or invalid.
+    ''' </summary>
     Private Sub ValidateFasta()
-        Throw New NotImplementedException("issue 3")
+        Dim before As FastaTypeEnum = FastaType
+        Dim isDna, isProtein, isInvalid As Boolean
+        Dim residues As New System.Text.StringBuilder
+        Dim lines() As String = tbxSeq.Text.Split(New Char() {Chr(10)})
+        numFasta = 0
+        If tbxSeq.Text.Trim <> "" And Not lines(0).StartsWith(">") Then numFasta = 1
+        For n As Integer = 0 To lines.Length
+            If n = lines.Length OrElse lines(n).StartsWith(">") Then
+                Dim query As String = residues.ToString.ToUpper
+                If query <> "" Then
+                    If Not Regex.IsMatch(query, not_dna) Then
+                        isDna = True
+                    ElseIf Not Regex.IsMatch(query, not_protein) Then
+                        isProtein = True
+                    Else
+                        isInvalid = True
+                    End If
+                End If
+                residues.Length = 0
+                If n < lines.Length Then numFasta += 1
+            Else
+                residues.Append(Regex.Replace(lines(n), "\s", ""))
+            End If
+        Next
+        If isInvalid Then
+            FastaType = FastaTypeEnum.invalidchar
+        ElseIf isDna And isProtein Then
+            FastaType = FastaTypeEnum.mixed
+        ElseIf isProtein Then
+            FastaType = FastaTypeEnum.protein
+        Else
+            FastaType = FastaTypeEnum.dna
+        End If
+
+        Dim ok As Boolean = (isDna Xor isProtein) And Not isInvalid
+        If ok Then
+            radBlastn_NCBI.Enabled = isDna
+            radBlastx_NCBI.Enabled = isDna
+            radTblastx_NCBI.Enabled = isDna
+            radBlastp_NCBI.Enabled = isProtein
+            radTblastn_NCBI.Enabled = isProtein
+            If isDna And (radBlastp_NCBI.Checked Or radTblastn_NCBI.Checked) Then radBlastn_NCBI.Checked = True
+            If isProtein And Not (radBlastp_NCBI.Checked Or radTblastn_NCBI.Checked) Then radBlastp_NCBI.Checked = True
+        End If
+        btnSubmit_NCBI.Enabled = ok
+        mnuJobSubmit.Enabled = ok
+        mnuFileSave.Enabled = ok
+        mnuFileSaveAs.Enabled = ok
+        ToolBar1.Buttons.Item(2).Enabled = ok
+
+        If FastaType = FastaTypeEnum.mixed And before <> FastaTypeEnum.mixed Then
+            MsgBox(errFastamixed, MsgBoxStyle.Exclamation, program_name)
+        ElseIf FastaType = FastaTypeEnum.invalidchar And before <> FastaTypeEnum.invalidchar Then
+            MsgBox(errFastainvalid, MsgBoxStyle.Exclamation, program_name)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The program follows the checked radio button (radBlastn_NCBI gives "blastn"); the database
+    ''' list, word size, EBI defaults and genetic code follow the program.
+    ''' </summary>
+    Private Sub radProgram_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) _
+        Handles radBlastn_NCBI.CheckedChanged, radBlastp_NCBI.CheckedChanged, radBlastx_NCBI.CheckedChanged, _
+        radTblastn_NCBI.CheckedChanged, radTblastx_NCBI.CheckedChanged
+        Dim rad As RadioButton = CType(sender, RadioButton)
+        If Not rad.Checked Then Exit Sub
+        program = rad.Name.Substring(3, rad.Name.IndexOf("_") - 3).ToLower
+        If program = "blastp" Or program = "blastx" Then
+            db_org_type = DbTypeEnum.protein
+            _Matrix_EBI = default_ProteinMatrix
+            _Strand_EBI = default_ProteinStrand
+            _Filter_EBI = default_ProteinFilter
+        Else
+            db_org_type = DbTypeEnum.dna
+            _Matrix_EBI = default_DNAMatrix
+            _Strand_EBI = default_DNAStrand
+            _Filter_EBI = default_DNAFilter
+        End If
+        dbtype = db_org_type
+        If program = "blastn" Then
+            _wordsize = default_wordsize_dna
+        Else
+            _wordsize = default_wordsize_p
+        End If
+        If radLocal.Checked Then
+            radLocal_CheckedChanged(radLocal, e)
+        ElseIf radEBIWU.Checked Then
+            radEBIWU_CheckedChanged(radEBIWU, e)
+        Else
+            radNCBI_CheckedChanged(radNCBI, e)
+        End If
+        cbGeneticCode.Visible = (program = "blastx" Or program = "tblastx") And Not radEBIWU.Checked
+        Label2.Visible = cbGeneticCode.Visible
+        EverChanged = True
     End Sub
 
     Private Sub SetProgram()
-        Throw New NotImplementedException("issue 3")
+        Select Case programinJob
+            Case "blastn"
+                radBlastn_NCBI.Checked = True
+            Case "blastp"
+                radBlastp_NCBI.Checked = True
+            Case "blastx"
+                radBlastx_NCBI.Checked = True
+            Case "tblastn"
+                radTblastn_NCBI.Checked = True
+            Case "tblastx"
+                radTblastx_NCBI.Checked = True
+        End Select
     End Sub
 
+    Private Sub btnOption_NCBI_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOption_NCBI.Click
+        If radEBIWU.Checked Then
+            Dim f As New OptionForm_EBI
+            f.ShowDialog(Me)
+        Else
+            Dim f As New OptionForm_NCBI
+            f.ShowDialog(Me)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' An untitled job, or an older .bsj job (saved back as .bsp), goes through Save As.
+    ''' </summary>
     Private Function SaveJob() As Boolean
-        Throw New NotImplementedException("issue 3")
+        If jobname = "" OrElse strFilename.EndsWith(bsjext) Then
+            mnuFileSaveAs_Click(mnuFileSaveAs, EventArgs.Empty)
+            Return jobname <> "" AndAlso File.Exists(strFilename) AndAlso Not EverChanged
+        End If
+        If SaveJobFiles() Then
+            EverChanged = False
+            Return True
+        End If
+        Return False
     End Function
 
+    ''' <summary>
+    ''' Writes the job folder (RID, OUTPUT, XML and the FASTA data that OpenFasta reads) and the job
+    ''' file: key and string elements in the order of bsj_keys, or bsjEBI_keys for EBI.
+    ''' </summary>
     Private Function SaveJobFiles() As Boolean
-        Throw New NotImplementedException("issue 3")
+        Dim jobdir As String = bsjdirDirectory & jobname
+        Dim keys() As String = bsj_keys
+        Dim values() As String
+        Dim machine As String = "NCBI"
+        If radEBIWU.Checked Then
+            keys = bsjEBI_keys
+            machine = "EBI:WU-Blast2"
+            values = New String() {_Matrix_EBI, _Strand_EBI, CStr(_Exp_EBI), _Filter_EBI, _Viewfilter_EBI, _
+                _Sensitibity_EBI, _Stats_EBI, CStr(_Topcombo_EBI), CStr(_Scores_EBI), CStr(_Align_EBI)}
+        Else
+            If radLocal.Checked Then machine = "Local"
+            values = New String() {CStr(cbGeneticCode.SelectedItem), CStr(_subfrom), CStr(_subto), _limit, _
+                IIf(_filter = 1, "L", ""), CStr(_expect), CStr(_wordsize), _matrix, _gapcosts, _addoption}
+        End If
+        Dim status As String = statusPending
+        If jobCompleted Then status = statusCompleted
+        Try
+            Directory.CreateDirectory(jobdir & "\" & jobdir_rid)
+            Directory.CreateDirectory(jobdir & "\" & jobdir_output)
+            Directory.CreateDirectory(jobdir & "\" & jobdir_xml)
+            Dim sw As New StreamWriter(jobdir & "\" & jobname & fastaext)
+            sw.Write(tbxSeq.Text)
+            sw.Close()
+
+            Dim w As New XmlTextWriter(strFilename, System.Text.Encoding.UTF8)
+            w.Formatting = Formatting.Indented
+            w.WriteStartDocument()
+            w.WriteStartElement("job")
+            Dim all As New List(Of String)(New String() {jobname, bsjdirDirectory, program, CStr(cbDbname_NCBI.SelectedItem)})
+            all.AddRange(values)
+            all.Add(machine)
+            all.Add(status)
+            For k As Integer = 0 To keys.Length - 1
+                w.WriteElementString("key", keys(k))
+                w.WriteElementString("string", all(k))
+            Next
+            w.WriteEndDocument()
+            w.Close()
+        Catch ex As Exception
+            MsgBox("Failed to save job files" & vbCrLf & ex.Message, MsgBoxStyle.Critical, program_name)
+            Return False
+        End Try
+        Return True
     End Function
 
+    ''' <summary>
+    ''' Opens a job file named on the command line, by File &gt; Open &gt; Job, a recent-job item or a
+    ''' drop.
+    ''' </summary>
     Private Sub OpenIt(ByVal filename As String)
-        Throw New NotImplementedException("issue 3")
+        NewJob()
+        ' NewJob leaves a changed job in place when the user cancels.
+        If EverChanged And tbxSeq.TextLength > 0 Then Exit Sub
+        strFilename = filename.Replace("/", "\")
+        OpenbsjErr = 0
+        If OpenJob() Then
+            Me.Text = jobname & " - BlastStation2"
+            UpdateRecentJob(strFilename)
+            mnuFileSave.Enabled = True
+            mnuFileSaveAs.Enabled = True
+            ToolBar1.Buttons.Item(2).Enabled = True
+        Else
+            MsgBox(errInvalidjob, MsgBoxStyle.Critical, program_name)
+            EverChanged = False
+            NewJob()
+        End If
     End Sub
 
+    ''' <summary>
+    ''' One key=value line of an older .bsj job file, Nothing for an empty file. A BlastStation2
+    ''' (XML) job file under the .bsj name is refused.
+    ''' </summary>
     Private Sub SetParam(ByVal line As String)
-        Throw New NotImplementedException("issue 3")
+        If line Is Nothing Then Exit Sub
+        If line.StartsWith("<") Then
+            If OpenbsjErr = 0 Then MsgBox(errBS2jobfile, MsgBoxStyle.Critical, program_name)
+            OpenbsjErr += 1
+        ElseIf line.IndexOf("=") > 0 Then
+            SetJobItem(line.Substring(0, line.IndexOf("=")).Trim, line.Substring(line.IndexOf("=") + 1).Trim)
+        End If
     End Sub
 
     Private Sub ClearResults()
-        Throw New NotImplementedException("issue 3")
+        alignTable = Nothing
+        DataGrid1.DataSource = Nothing
+        ReDim hsp(1)
+        ReDim HitId(1)
+        ReDim HitDef(1)
+        ReDim HitAcc(1)
+        ReDim HitLen(1)
+        HSPnumList = Nothing
+        Qlen = 0
+        Qdesc = ""
+        PictureBox1.Invalidate()
+        PictureBox2.Invalidate()
     End Sub
 
     Private Function TrimRecentJobPath(ByVal n As Integer, ByVal path As String) As String
-        Throw New NotImplementedException("issue 3")
+        Return CStr(n) & " " & FormatdbForm.TrimPath(path, menuWidth)
     End Function
+
+    Private Sub mnuFileRec_Click(ByVal sender As Object, ByVal e As System.EventArgs) _
+        Handles mnuFileRec0.Click, mnuFileRec1.Click, mnuFileRec2.Click, mnuFileRec3.Click
+        OpenIt(recentJobs(Array.IndexOf(New MenuItem() {mnuFileRec0, mnuFileRec1, mnuFileRec2, mnuFileRec3}, sender)))
+    End Sub
+
+    Private Sub mnuToolbarOpenJob_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuToolbarOpenJob.Click
+        OpenOneJob()
+    End Sub
+
+    Private Sub mnuToolbarOpenFile_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuToolbarOpenFile.Click
+        mnuFileOpenFile.PerformClick()
+    End Sub
+
+    Private Sub ToolBar1_ButtonClick(ByVal sender As Object, ByVal e As ToolBarButtonClickEventArgs) Handles ToolBar1.ButtonClick
+        Select Case ToolBar1.Buttons.IndexOf(e.Button)
+            Case 0
+                mnuFileNew.PerformClick()
+            Case 1
+                mnuFileOpenJob.PerformClick()
+            Case 2
+                mnuFileSave.PerformClick()
+            Case 3
+                mnuFilePrint.PerformClick()
+            Case 5
+                mnuJobView.PerformClick()
+        End Select
+    End Sub
+
+    Private Sub Panel_DragEnter(ByVal sender As Object, ByVal e As DragEventArgs) _
+        Handles pnlSeq.DragEnter, pnlParameter.DragEnter, pnlResults.DragEnter
+        If e.Data.GetDataPresent(DataFormats.FileDrop) Then
+            e.Effect = DragDropEffects.Copy
+        Else
+            e.Effect = DragDropEffects.None
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' A dropped job file is opened; any other file is read as FASTA data.
+    ''' </summary>
+    Private Sub Panel_DragDrop(ByVal sender As Object, ByVal e As DragEventArgs) _
+        Handles pnlSeq.DragDrop, pnlParameter.DragDrop, pnlResults.DragDrop
+        Dim files() As String = CType(e.Data.GetData(DataFormats.FileDrop, False), String())
+        Dim ext As String = Path.GetExtension(files(0)).ToLower
+        If ext = bspext Or ext = bsjext Then
+            OpenIt(files(0))
+        Else
+            Dim fsReader As New StreamReader(files(0))
+            tbxSeq.Text = fsReader.ReadToEnd
+            fsReader.Close()
+            ValidateFasta()
+        End If
+    End Sub
+
+    Private Sub mnuEditPref_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuEditPref.Click
+        Dim f As New PreferencesForm
+        If f.ShowDialog(Me) = DialogResult.OK Then
+            tbxSeq.Font = New Font(fastaFontface, fastaFontsize)
+            DataGrid1.Font = New Font(tableFontface, tableFontsize)
+            PictureBox1.Invalidate()
+            PictureBox2.Invalidate()
+        End If
+    End Sub
+
+    Private Sub mnuHelpSupport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHelpSupport.Click
+        System.Diagnostics.Process.Start(SupportPage)
+    End Sub
+
+    ''' <summary>
+    ''' Refused while a search runs; otherwise a changed job may be saved, and every setting New
+    ''' reads is written back with the recent jobs.
+    ''' </summary>
+    Private Sub MainForm_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+        For Each t As Thread In searchThread
+            If Not t Is Nothing AndAlso t.IsAlive Then
+                MsgBox(searching_text, MsgBoxStyle.Exclamation, program_name)
+                e.Cancel = True
+                Exit Sub
+            End If
+        Next
+        If EverChanged And tbxSeq.TextLength > 0 Then
+            If AskSave() = vbCancel Then
+                e.Cancel = True
+                Exit Sub
+            End If
+        End If
+        Dim place As Rectangle = Me.Bounds
+        If WindowState <> FormWindowState.Normal Then place = Me.RestoreBounds
+        Dim key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(property_registry)
+        key.SetValue("MainFormX", place.X)
+        key.SetValue("MainFormY", place.Y)
+        key.SetValue("MainFormW", place.Width)
+        key.SetValue("MainFormH", place.Height)
+        key.SetValue("MainFormMax", IIf(WindowState = FormWindowState.Maximized, 1, 0))
+        key.SetValue("pnlGraphH", pnlGraph.Height)
+        key.SetValue("maxQueue", maxQueue)
+        key.SetValue("NumLaunch", numLaunch + 1)
+        key.SetValue("fastaFontface", fastaFontface)
+        key.SetValue("fastaFontsize", fastaFontsize)
+        key.SetValue("graphFontface", graphFontface)
+        key.SetValue("graphFontsize", graphFontsize)
+        key.SetValue("tableFontface", tableFontface)
+        key.SetValue("tableFontsize", tableFontsize)
+        key.Close()
+        key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(recent_registry)
+        For i As Integer = 0 To 3
+            key.SetValue("File" & CStr(i), recentJobs(i) & "")
+        Next
+        key.Close()
+    End Sub
+
+    Private Sub MainForm_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
+        PictureBox1.Width = Math.Max(pnlGraph.ClientSize.Width - scrollbarWidth, 1)
+        PictureBox1.Invalidate()
+        PictureBox2.Invalidate()
+    End Sub
 
 End Class

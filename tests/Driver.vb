@@ -33,6 +33,47 @@ Public Class Driver
         Return Me
     End Function
 
+    ''' <summary>The start of a trial user: Try on the reminder, Yes to "Start anyway?".</summary>
+    Public Function Trial() As Driver
+        [On](Of ReminderForm)(Sub(f) f.btnTry.PerformClick())
+        Return Answer("Start anyway?", DialogResult.Yes)
+    End Function
+
+    ''' <summary>Types name into the shown file dialog and presses its Open or Save button.</summary>
+    Public Function FileDialog(ByVal dialog As Func(Of FileDialog), ByVal name As String) As Driver
+        steps.Add(New KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form))(
+            Function(f) CType(Field(dialog(), "openSaveButton"), Button).FindForm() Is f,
+            Sub(f)
+                CType(Field(dialog(), "fileNameComboBox"), ComboBox).Text = name
+                CType(Field(dialog(), "openSaveButton"), Button).PerformClick()
+            End Sub))
+        Return Me
+    End Function
+
+    ''' <summary>Picks a size in the shown font dialog and presses OK.</summary>
+    Public Function FontSize(ByVal size As String) As Driver
+        steps.Add(New KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form))(
+            Function(f) All(Of ListBox)(f).Exists(Function(l) l.Items.Contains(size)),
+            Sub(f)
+                All(Of ListBox)(f).Find(Function(l) l.Items.Contains(size)).SelectedItem = size
+                All(Of Button)(f).Find(Function(b) b.Text = "OK").PerformClick()
+            End Sub))
+        Return Me
+    End Function
+
+    Public Shared Function Field(ByVal o As Object, ByVal name As String) As Object
+        Return o.GetType().BaseType.GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(o)
+    End Function
+
+    Public Shared Function All(Of T As Control)(ByVal root As Control) As List(Of T)
+        Dim found As New List(Of T)
+        For Each c As Control In root.Controls
+            If TypeOf c Is T Then found.Add(CType(c, T))
+            found.AddRange(All(Of T)(c))
+        Next
+        Return found
+    End Function
+
     ''' <summary>The text of a message box, Nothing for any other form.</summary>
     Public Shared Function MessageText(ByVal f As Form) As String
         Dim field As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
@@ -61,7 +102,13 @@ Public Class Driver
                     Dim act As Action(Of Form) = steps(0).Value
                     steps.RemoveAt(0)
                     ' Run after this tick, so a dialog the action opens gets its own ticks.
-                    shown(i).BeginInvoke(act, shown(i))
+                    shown(i).BeginInvoke(New Action(Of Form)(Sub(f)
+                                                                 Try
+                                                                     act(f)
+                                                                 Catch ex As Exception
+                                                                     Messages.Add(ex.ToString())
+                                                                 End Try
+                                                             End Sub), shown(i))
                     Return
                 End If
             Next
