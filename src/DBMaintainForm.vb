@@ -324,7 +324,7 @@ Partial Public Class MainForm
 			dnadbfiles.Length - 1)
 			ix = 0
 			For Each p In dnadbfiles
-				'retrieve filename from the fullpath
+				'retrieve filename from the fullpath (under Mono the folder ends in "/")
 				patn = ".nsq$"
 				rep = ""
 				output = _
@@ -332,7 +332,7 @@ Partial Public Class MainForm
 				Replace(p, patn, rep)
 				dnapath = _
 				output. _
-				Substring(output.LastIndexOf("\") + 1)
+				Substring(output.LastIndexOfAny(New Char() {"\"c, "/"c}) + 1)
 				dnadbname_local(ix) = dnapath
 				ix += 1
 			Next
@@ -345,7 +345,7 @@ Partial Public Class MainForm
 			proteindbfiles.Length - 1)
 			ix = 0
 			For Each p In proteindbfiles
-				'retrieve filename from the fullpath
+				'retrieve filename from the fullpath (under Mono the folder ends in "/")
 				patn = ".psq$"
 				rep = ""
 				output = _
@@ -353,7 +353,7 @@ Partial Public Class MainForm
 				Replace(p, patn, rep)
 				proteinpath = _
 				output. _
-				Substring(output.LastIndexOf("\") + 1)
+				Substring(output.LastIndexOfAny(New Char() {"\"c, "/"c}) + 1)
 				proteindbname_local(ix) = _
 				proteinpath
 				ix += 1
