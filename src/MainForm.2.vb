@@ -426,36 +426,307 @@ Partial Public Class MainForm
         End If
         MyBase.Dispose(disposing)
     End Sub
+#Region "Searching"
+    Private stopped As Boolean
+
+    Private Sub btnSubmit_NCBI_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSubmit_NCBI.Click, mnuJobSubmit.Click
+        Search(False)
+    End Sub
+
+    Private Sub btnRestart_NCBI_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRestart_NCBI.Click, mnuJobRestart.Click
+        Search(True)
+    End Sub
+
+    Private Sub btnCancel_NCBI_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel_NCBI.Click, mnuJobCancel.Click
+        StopSearch()
+        sbMsg.Text = sbmCancelled
+    End Sub
+
+    ''' <summary>
+    ''' Saves the job and splits its queries into RID\&lt;n&gt;.fasta on splitThread; once they are
+    ''' written (UpdateSavingStatus) the chosen machine's task runs. A resumed search goes on with
+    ''' the queries that have no result yet.
+    ''' </summary>
+    Private Sub Search(ByVal resumed As Boolean)
+        If jobname = "" Or EverChanged Then
+            If FirstAskSave() <> vbYes Then Exit Sub
+        End If
+        Dim jobdir As String = bsjdirDirectory & jobname
+        If Not resumed Then
+            Dim question As String = ""
+            If jobCompleted Then
+                question = research_text
+            ElseIf IO.Directory.GetFiles(jobdir & "\" & jobdir_xml).Length > 0 Then
+                question = interrupt_text
+            End If
+            If question <> "" AndAlso MsgBox(question, MsgBoxStyle.YesNo Or MsgBoxStyle.Question, program_name) <> MsgBoxResult.Yes Then Exit Sub
+            For Each folder As String In New String() {jobdir_output, jobdir_xml}
+                For Each f As String In IO.Directory.GetFiles(jobdir & "\" & folder)
+                    IO.File.Delete(f)
+                Next
+            Next
+            If jobCompleted Then
+                jobCompleted = False
+                SaveJobFiles()
+                TabControl1.TabPages.Remove(tpResults)
+                ClearResults()
+            End If
+        End If
+        stopped = False
+        NextData = 0
+        numRID = 0
+        numErr = 0
+        errStatus = 0
+        nThread = 0
+        numFinished = IO.Directory.GetFiles(jobdir & "\" & jobdir_xml).Length
+        SearchControls(True)
+        Task2.seq = tbxSeq.Text
+        Task2.jobdir = jobdir
+        Task2.bsjfile = strFilename
+        Task2.fastaext = fastaext
+        Task2.jobdir_rid = jobdir_rid
+        splitThread = New Thread(AddressOf Task2.SplitMultiFasta)
+        splitThread.IsBackground = True
+        splitThread.Start()
+    End Sub
+
+    ''' <summary>
+    ''' Starts the task of the chosen machine on its threads over the count queries of the job.
+    ''' </summary>
+    Private Sub RunTasks(ByVal count As Integer)
+        Dim jobdir As String = bsjdirDirectory & jobname
+        Dim dbname As String = CStr(cbDbname_NCBI.SelectedItem)
+        Dim expectstr As String = _expect.ToString(Globalization.CultureInfo.InvariantCulture)
+        Dim gaps() As String = _gapcosts.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
+        Dim code As String = ""
+        If cbGeneticCode.Visible And Not cbGeneticCode.SelectedItem Is Nothing Then
+            code = System.Text.RegularExpressions.Regex.Match(CStr(cbGeneticCode.SelectedItem), "\((\d+)\)").Groups(1).Value
+        End If
+        Dim work As ThreadStart
+        Dim threads As Integer
+        numFasta = count
+        If radEBIWU.Checked Then
+            Dim p As EBIWUBlast.inputParams = ETask.EBIWUBlastparams
+            p.program = program
+            p.database = dbname
+            p.matrix = _Matrix_EBI
+            p.exp = _Exp_EBI
+            p.echofilter = (_Viewfilter_EBI = "yes")
+            p.filter = _Filter_EBI
+            p.numal = _Align_EBI
+            p.scores = _Scores_EBI
+            p.sensitivity = _Sensitibity_EBI
+            p.stats = _Stats_EBI
+            p.strand = _Strand_EBI
+            p.topcombon = _Topcombo_EBI
+            p.async = True
+            p.email = EBISupportEmail
+            ETask.maxQueue = default_EBIMaxQueue
+            ETask.jobdir = jobdir
+            ETask.bsjfile = strFilename
+            ETask.ridext = ridext
+            ETask.outputext = EBIoutputext
+            ETask.xmlext = xmlext
+            ETask.fastaext = fastaext
+            ETask.jobdir_rid = jobdir_rid
+            ETask.jobdir_output = jobdir_output
+            ETask.jobdir_xml = jobdir_xml
+            threads = EBInumThread
+            work = AddressOf ETask.SubmitJob
+        ElseIf radLocal.Checked Then
+            Dim opt As New System.Text.StringBuilder("-p " & program & " -d """ & DB_directory & "\" & dbname & """")
+            opt.Append(" -e " & expectstr & " -W " & _wordsize)
+            If program <> "blastn" Then opt.Append(" -M " & _matrix)
+            If gaps.Length = 2 Then opt.Append(" -G " & gaps(0) & " -E " & gaps(1))
+            opt.Append(" -F " & IIf(_filter = 1, "T", "F"))
+            If _subfrom > 0 Or _subto > 0 Then opt.Append(" -L " & _subfrom & "," & _subto)
+            If code <> "" Then opt.Append(" -Q " & code)
+            If _addoption <> "" Then opt.Append(" " & _addoption)
+            LTask.sbPostData = opt
+            LTask.blastexe = LocalBlast
+            LTask.jobdir = jobdir
+            LTask.bsjfile = strFilename
+            LTask.ridext = ridext
+            LTask.outputext = outputext
+            LTask.xmlext = xmlext
+            LTask.fastaext = fastaext
+            LTask.jobdir_rid = jobdir_rid
+            LTask.jobdir_output = jobdir_output
+            LTask.jobdir_xml = jobdir_xml
+            threads = 1
+            work = AddressOf LTask.LocalJob
+        Else
+            Dim post As New System.Text.StringBuilder("CMD=Put&PROGRAM=" & program & "&DATABASE=" & System.Web.HttpUtility.UrlEncode(dbname))
+            post.Append("&EXPECT=" & expectstr & "&WORD_SIZE=" & _wordsize)
+            If program <> "blastn" Then post.Append("&MATRIX_NAME=" & _matrix)
+            If _gapcosts <> "" Then post.Append("&GAPCOSTS=" & System.Web.HttpUtility.UrlEncode(_gapcosts))
+            If _filter = 1 Then post.Append("&FILTER=L")
+            If _subfrom > 0 Or _subto > 0 Then post.Append("&QUERY_FROM=" & _subfrom & "&QUERY_TO=" & _subto)
+            If _limit <> "" And _limit <> default_limit Then post.Append("&ENTREZ_QUERY=" & System.Web.HttpUtility.UrlEncode(_limit))
+            If code <> "" Then post.Append("&GENETIC_CODE=" & code)
+            If _addoption <> "" Then post.Append("&OTHER_ADVANCED=" & System.Web.HttpUtility.UrlEncode(_addoption))
+            post.Append("&")
+            Task.sbPostData = post
+            Task.maxQueue = maxQueue
+            Task.jobdir = jobdir
+            Task.bsjfile = strFilename
+            Task.ridext = ridext
+            Task.outputext = outputext
+            Task.xmlext = xmlext
+            Task.fastaext = fastaext
+            Task.jobdir_rid = jobdir_rid
+            Task.jobdir_output = jobdir_output
+            Task.jobdir_xml = jobdir_xml
+            threads = MaxThread
+            work = AddressOf Task.SubmitJob
+        End If
+        numThread = Math.Max(1, Math.Min(threads, count - numFinished))
+        d1 = DateTime.Now
+        sbMsg.Text = sbmRunning
+        For i As Integer = 0 To numThread - 1
+            searchThread(i) = New Thread(work)
+            searchThread(i).IsBackground = True
+            searchThread(i).Start()
+        Next
+    End Sub
+
+    Private Sub StopSearch()
+        stopped = True
+        For Each t As Thread In searchThread
+            If Not t Is Nothing AndAlso t.IsAlive AndAlso Not t Is Thread.CurrentThread Then t.Abort()
+        Next
+        If Not splitThread Is Nothing AndAlso splitThread.IsAlive Then splitThread.Abort()
+        SearchControls(False)
+        btnRestart_NCBI.Enabled = True
+        mnuJobRestart.Enabled = True
+    End Sub
+
+    Private Sub SearchControls(ByVal running As Boolean)
+        tbxSeq.ReadOnly = running
+        GroupBox2.Enabled = Not running
+        btnOption_NCBI.Enabled = Not running
+        cbDbname_NCBI.Enabled = Not running
+        btnCancel_NCBI.Enabled = running
+        mnuJobCancel.Enabled = running
+        btnRestart_NCBI.Enabled = False
+        mnuJobRestart.Enabled = False
+        If running Then
+            For Each c As Control In New Control() {btnSubmit_NCBI, radBlastn_NCBI, radBlastp_NCBI, radBlastx_NCBI, radTblastn_NCBI, radTblastx_NCBI}
+                c.Enabled = False
+            Next
+            mnuJobSubmit.Enabled = False
+        Else
+            ValidateFasta()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Hands out the next query that has no result yet; -1 when none is left or the run stopped.
+    ''' </summary>
     Public Function GetNextData() As Integer
-        Throw New NotImplementedException("issue 5")
+        SyncLock searchThread
+            Do While Not stopped And NextData < numFasta
+                NextData += 1
+                If Not IO.File.Exists(bsjdirDirectory & jobname & "\" & jobdir_xml & "\" & CStr(NextData - 1) & xmlext) Then
+                    Return NextData - 1
+                End If
+            Loop
+            Return -1
+        End SyncLock
     End Function
 
     Public Sub IncFinished()
-        Throw New NotImplementedException("issue 5")
+        SyncLock searchThread
+            numFinished += 1
+        End SyncLock
     End Sub
 
     Public Sub IncErrors()
-        Throw New NotImplementedException("issue 5")
+        SyncLock searchThread
+            numErr += 1
+        End SyncLock
     End Sub
 
+    ''' <summary>
+    ''' Raised by the tasks on their threads (which: 0 submitted, 1 finished, 2 thread done, 3
+    ''' error counted); the job is completed when every thread has reported 2.
+    ''' </summary>
     Private Sub UpdateStatusBar(ByVal which As Integer, ByVal num As Integer)
-        Throw New NotImplementedException("issue 5")
+        If InvokeRequired Then
+            Invoke(New UpdateSBDelegate(AddressOf UpdateStatusBar), New Object() {which, num})
+            Exit Sub
+        End If
+        If which = 0 Then numRID += 1
+        If which = 2 Then nThread += 1
+        sbSubmitted.Text = sbmSubmitted & " " & numRID
+        sbFinished.Text = sbmFinished & " " & numFinished
+        sbError.Text = sbmError & " " & numErr
+        If which = 2 And nThread = numThread And Not stopped Then
+            SearchControls(False)
+            jobCompleted = True
+            SaveJobFiles()
+            sbMsg.Text = sbmCompleted
+            mnuJobView.Enabled = True
+            ToolBar1.Buttons.Item(5).Enabled = True
+            If MsgBox(done_text, MsgBoxStyle.YesNo Or MsgBoxStyle.Question, program_name) = MsgBoxResult.Yes Then
+                ShowResults()
+            End If
+        End If
     End Sub
 
     Private Sub ErrorinThread(ByVal which As Integer, ByVal num As Integer)
-        Throw New NotImplementedException("issue 5")
+        If InvokeRequired Then
+            Invoke(New RaiseErrDelegate(AddressOf ErrorinThread), New Object() {which, num})
+            Exit Sub
+        End If
+        If errStatus <> 0 Then Exit Sub
+        errStatus = 1
+        StopSearch()
+        sbMsg.Text = sbmCancelled
+        MsgBox(errThread(which) & errThreadAppend, MsgBoxStyle.Critical, program_name)
     End Sub
 
+    ''' <summary>
+    ''' Raised by SplitFasta: 0 when it starts writing, 1 with the number of queries written.
+    ''' </summary>
     Private Sub UpdateSavingStatus(ByVal which As Integer, ByVal num As Integer)
-        Throw New NotImplementedException("issue 5")
+        If InvokeRequired Then
+            Invoke(New UpdateSSDelegate(AddressOf UpdateSavingStatus), New Object() {which, num})
+            Exit Sub
+        End If
+        If which = 0 Then
+            sbMsg.Text = sbmSaving
+        ElseIf Not stopped Then
+            RunTasks(num)
+        End If
     End Sub
 
+    ''' <summary>
+    ''' Detector: 0 when its probe starts, 1 when NCBI answered, 2 when it did not.
+    ''' </summary>
     Private Sub DetectCongestion(ByVal num As Integer)
-        Throw New NotImplementedException("issue 5")
+        If InvokeRequired Then
+            Invoke(New DetectTimerDelegate(AddressOf DetectCongestion), New Object() {num})
+            Exit Sub
+        End If
+        If num = 0 Then
+            sec1 = Environment.TickCount
+        ElseIf Not btnCancel_NCBI.Enabled Then
+            If num = 1 Then
+                sbMsg.Text = "    NCBI answered in " & CStr((Environment.TickCount - sec1) \ 1000) & " s"
+            Else
+                sbMsg.Text = "    NCBI is not answering"
+            End If
+        End If
     End Sub
 
     Private Sub DetectTimerEvent(ByVal sender As Object, ByVal e As EventArgs)
-        Throw New NotImplementedException("issue 5")
+        If detThread Is Nothing OrElse Not detThread.IsAlive Then
+            detThread = New Thread(AddressOf Task3.SubmitDetector)
+            detThread.IsBackground = True
+            detThread.Start()
+        End If
     End Sub
+#End Region
 
 End Class

@@ -13,6 +13,10 @@ Partial Public Class MainForm
     Inherits System.Windows.Forms.Form
 
 
+    Private Sub ShowResults()
+        Throw New NotImplementedException("issue 6")
+    End Sub
+
     Private Function CountOutput() As Integer
         Throw New NotImplementedException("issue 6")
     End Function

@@ -311,6 +311,7 @@ Public Class MainForm
         AddHandler myTimer.Tick, AddressOf DetectTimerEvent
 
         myTimer.Interval = DetectInterval
+        myTimer.Start()
 
         '2007.10.22  Ver2.28
         Call CreateBSDir()
@@ -1154,6 +1155,13 @@ Public Class MainForm
             mnuFileSave.Enabled = True
             mnuFileSaveAs.Enabled = True
             ToolBar1.Buttons.Item(2).Enabled = True
+            Dim jobdir As String = bsjdirDirectory & jobname & "\"
+            If Not jobCompleted AndAlso Directory.Exists(jobdir & jobdir_rid) AndAlso _
+                Directory.GetFiles(jobdir & jobdir_rid).Length + Directory.GetFiles(jobdir & jobdir_xml).Length > 0 Then
+                sbMsg.Text = sbmInterrupted
+                btnRestart_NCBI.Enabled = True
+                mnuJobRestart.Enabled = True
+            End If
         Else
             MsgBox(errInvalidjob, MsgBoxStyle.Critical, program_name)
             EverChanged = False

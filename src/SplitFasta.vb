@@ -28,6 +28,7 @@ Public Class SplitFasta
         Dim doneflag As Boolean
         Dim fastastr As StringBuilder
 
+        RaiseEvent UpdateSS(0, 0)
         ClearFiles()
         minArray = Split(GetDescLine, " ")
         ReDim intArray(UBound(minArray))
@@ -75,6 +76,7 @@ Public Class SplitFasta
                 MsgBox("Faled to split Fasta" & vbCrLf & exn1.Message, MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "BlastStation2")
             End Try
         Next fc
+        RaiseEvent UpdateSS(1, fastaArray.Length)
 
     End Sub
 

@@ -33,6 +33,13 @@ Public Class Driver
         Return Me
     End Function
 
+    ''' <summary>Runs action once condition holds (checked on every tick).</summary>
+    Public Function [When](ByVal condition As Func(Of Boolean), ByVal action As Action) As Driver
+        steps.Add(New KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form))(
+            Function(f) TypeOf f Is MainForm AndAlso condition(), Sub(f) action()))
+        Return Me
+    End Function
+
     ''' <summary>The start of a trial user: Try on the reminder, Yes to "Start anyway?".</summary>
     Public Function Trial() As Driver
         [On](Of ReminderForm)(Sub(f) f.btnTry.PerformClick())

@@ -1,0 +1,146 @@
+Imports System.IO
+Imports Microsoft.Win32
+
+Public Class SearchTests
+
+    ''' <summary>Part of sequence n (1-based) of a stand-in FASTA file, as a query named name.</summary>
+    Public Shared Function Query(ByVal fasta As String, ByVal n As Integer, ByVal start As Integer, ByVal length As Integer, ByVal name As String) As String
+        Dim seqs() As String = File.ReadAllText(Path.Combine(Environment.GetEnvironmentVariable("BS_STUBS"), fasta)).Split(">"c)
+        Dim seq As String = String.Join("", seqs(n).Split(New Char() {Chr(10)}).Skip(1))
+        Return ">" & name & vbLf & seq.Substring(start, length) & vbLf
+    End Function
+
+    Public Shared Function JobDir(ByVal name As String) As String
+        Return Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "/BlastStation Jobs/bsjdir/" & name & "/"
+    End Function
+
+    ''' <summary>Types the queries, picks the machine, submits (saving the job as name) and waits.</summary>
+    Public Shared Function Submit(ByVal d As Driver, ByVal queries As String, ByVal machine As Func(Of MainForm, RadioButton), ByVal name As String) As Driver
+        d.On(Of MainForm)(Sub(f)
+                              f.tbxSeq.Text = queries
+                              machine(f).Checked = True
+                              f.btnSubmit_NCBI.PerformClick()
+                          End Sub)
+        d.Answer("About to save job before search.", DialogResult.Yes)
+        Return d.FileDialog(Function() Startup.BSForm.SaveFileDialog1, name)
+    End Function
+
+    <Fact>
+    Public Sub NcbiSearchOfTwoDnaQueries()
+        Dim status As String = Nothing
+        Using d As New Driver
+            d.Trial()
+            Submit(d, Query("dna.fasta", 1, 20, 300, "q1") & Query("dna.fasta", 3, 0, 250, "q2"), Function(f) f.radNCBI, "ncbi")
+            d.Answer("Search is completed.", DialogResult.No)
+            d.On(Of MainForm)(Sub(f)
+                                  status = f.sbSubmitted.Text & "|" & f.sbFinished.Text & "|" & f.sbMsg.Text & "|" & f.mnuJobView.Enabled
+                                  f.Close()
+                              End Sub)
+            Startup.Main(New String() {})
+            Assert.True(d.Done, String.Join(" | ", d.Messages))
+        End Using
+        Assert.Equal("Submitted 2|Finished 2|    Search completed|True", status)
+        Dim xml0 As String = File.ReadAllText(JobDir("ncbi") & "XML/0.xml")
+        Assert.Contains("<Hit_id>gi|9000001|gb|XD000001.1|</Hit_id>", xml0)
+        Assert.Contains("<Hsp_identity>300</Hsp_identity>", xml0)
+        Assert.Contains("<BlastOutput_query-def>q2</BlastOutput_query-def>", File.ReadAllText(JobDir("ncbi") & "XML/1.xml"))
+        Assert.Contains("Identities = 300/300", File.ReadAllText(JobDir("ncbi") & "OUTPUT/0.html"))
+        Assert.Contains("<string>Completed</string>", File.ReadAllText(JobDir("ncbi") & "../../bsj/ncbi.bsp"))
+    End Sub
+
+    <Fact>
+    Public Sub EbiSearchOfOneProteinQuery()
+        Using d As New Driver
+            d.Trial()
+            Submit(d, Query("protein.fasta", 3, 10, 150, "p1"), Function(f) f.radEBIWU, "ebi")
+            d.Answer("Search is completed.", DialogResult.No)
+            d.On(Of MainForm)(Sub(f) f.Close())
+            Startup.Main(New String() {})
+            Assert.True(d.Done, String.Join(" | ", d.Messages))
+        End Using
+        Assert.Contains("Query= p1", File.ReadAllText(JobDir("ebi") & "OUTPUT/0.txt"))
+        Dim xml As String = File.ReadAllText(JobDir("ebi") & "XML/0.xml")
+        Assert.Matches("<hit number=""1"" database=""uniprot"" id=""XP0003""", xml)
+        Assert.Contains("<identity>100</identity>", xml)
+    End Sub
+
+    <Fact>
+    Public Sub LocalSearchOfOneProteinQuery()
+        Using d As New Driver
+            d.Trial()
+            Submit(d, Query("protein.fasta", 5, 0, 120, "p1"), Function(f) f.radLocal, "local")
+            d.Answer("Search is completed.", DialogResult.No)
+            d.On(Of MainForm)(Sub(f) f.Close())
+            Startup.Main(New String() {})
+            Assert.True(d.Done, String.Join(" | ", d.Messages))
+        End Using
+        Assert.Contains("Identities = 120/120", File.ReadAllText(JobDir("local") & "OUTPUT/0.html"))
+        Assert.Contains("<Hit_id>sp|XP0005.1|</Hit_id>", File.ReadAllText(JobDir("local") & "XML/0.xml"))
+        Assert.Empty(Directory.GetFiles(JobDir("local") & "RID"))
+    End Sub
+
+    <Fact>
+    Public Sub CancelledSearchResumesWithTheRest()
+        Dim queries As String = ""
+        For n As Integer = 1 To 4
+            queries &= Query("dna.fasta", n, 0, 200, "q" & n)
+        Next
+        Dim afterCancel As Integer
+        Dim first As DateTime
+        Using d As New Driver
+            d.Trial()
+            Submit(d, queries, Function(f) f.radLocal, "resume")
+            d.When(Function() File.Exists(JobDir("resume") & "XML/0.xml"), Sub() Startup.BSForm.btnCancel_NCBI.PerformClick())
+            d.When(Function() Startup.BSForm.btnRestart_NCBI.Enabled,
+                   Sub()
+                       Threading.Thread.Sleep(3000)
+                       afterCancel = Directory.GetFiles(JobDir("resume") & "XML").Length
+                       first = File.GetLastWriteTime(JobDir("resume") & "XML/0.xml")
+                       Startup.BSForm.btnRestart_NCBI.PerformClick()
+                   End Sub)
+            d.Answer("Search is completed.", DialogResult.No)
+            d.On(Of MainForm)(Sub(f) f.Close())
+            Startup.Main(New String() {})
+            Assert.True(d.Done, String.Join(" | ", d.Messages))
+        End Using
+        Assert.InRange(afterCancel, 1, 3)
+        Assert.Equal(4, Directory.GetFiles(JobDir("resume") & "XML").Length)
+        Assert.Equal(first, File.GetLastWriteTime(JobDir("resume") & "XML/0.xml"))
+    End Sub
+
+    <Fact>
+    Public Sub SearchWithTheServerStoppedIsAborted()
+        Registry.CurrentUser.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Internet Settings").SetValue("ProxyServer", "127.0.0.1:1")
+        Dim resumable As Boolean
+        Using d As New Driver
+            d.Trial()
+            Submit(d, Query("dna.fasta", 1, 0, 200, "q1"), Function(f) f.radNCBI, "offline")
+            d.Answer("Could not connect to NCBI." & vbCrLf & "This job is aborted.", DialogResult.OK)
+            d.On(Of MainForm)(Sub(f)
+                                  resumable = f.btnRestart_NCBI.Enabled And Not f.btnCancel_NCBI.Enabled
+                                  f.Close()
+                              End Sub)
+            Startup.Main(New String() {})
+            Assert.True(d.Done, String.Join(" | ", d.Messages))
+        End Using
+        Assert.True(resumable)
+    End Sub
+
+    <Fact>
+    Public Sub DetectorProbesNcbiOnTheTimer()
+        Dim report As String = Nothing
+        Using d As New Driver
+            d.Trial()
+            d.On(Of MainForm)(Sub(f) f.GetType().GetMethod("DetectTimerEvent", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
+                                  .Invoke(f, New Object() {Nothing, EventArgs.Empty}))
+            d.When(Function() Startup.BSForm.sbMsg.Text <> "", Sub()
+                                                                   report = Startup.BSForm.sbMsg.Text
+                                                                   Startup.BSForm.Close()
+                                                               End Sub)
+            Startup.Main(New String() {})
+            Assert.True(d.Done, String.Join(" | ", d.Messages))
+        End Using
+        Assert.Matches("NCBI answered in \d+ s", report)
+    End Sub
+
+End Class
