@@ -616,7 +616,7 @@ Partial Public Class MainForm
             Next
             mnuJobSubmit.Enabled = False
         Else
-            ValidateFasta()
+            ValidateFasta(False)
         End If
     End Sub
 

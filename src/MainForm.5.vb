@@ -939,7 +939,14 @@ Public Class MainForm
 
     Private Sub tbxSeq_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbxSeq.TextChanged
         EverChanged = True
-        ValidateFasta()
+        ValidateFasta(False)
+    End Sub
+
+    ''' <summary>
+    ''' Typed data is told about when the user leaves the box, not at every key.
+    ''' </summary>
+    Private Sub tbxSeq_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbxSeq.Leave
+        If Not tbxSeq.ReadOnly Then ValidateFasta()
     End Sub
 
     Private Sub cbDbname_NCBI_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) _
@@ -949,11 +956,10 @@ Public Class MainForm
 
     ''' <summary>
     ''' Sorts the queries of tbxSeq (a query starts at a "&gt;" line; text before the first one is a
-    ''' query too) into DNA and protein, enables the programs and Submit that fit, and tells once
-    ''' when the data turns mixed or invalid.
+    ''' query too) into DNA and protein, enables the programs and Submit that fit, and tells when
+    ''' the data is mixed or invalid.
     ''' </summary>
-    Private Sub ValidateFasta()
-        Dim before As FastaTypeEnum = FastaType
+    Private Sub ValidateFasta(Optional ByVal tell As Boolean = True)
         Dim isDna, isProtein, isInvalid As Boolean
         Dim residues As New System.Text.StringBuilder
         Dim lines() As String = tbxSeq.Text.Split(New Char() {Chr(10)})
@@ -1003,9 +1009,9 @@ Public Class MainForm
         mnuFileSaveAs.Enabled = ok
         ToolBar1.Buttons.Item(2).Enabled = ok
 
-        If FastaType = FastaTypeEnum.mixed And before <> FastaTypeEnum.mixed Then
+        If tell And FastaType = FastaTypeEnum.mixed Then
             MsgBox(errFastamixed, MsgBoxStyle.Exclamation, program_name)
-        ElseIf FastaType = FastaTypeEnum.invalidchar And before <> FastaTypeEnum.invalidchar Then
+        ElseIf tell And FastaType = FastaTypeEnum.invalidchar Then
             MsgBox(errFastainvalid, MsgBoxStyle.Exclamation, program_name)
         End If
     End Sub
@@ -1156,7 +1162,9 @@ Public Class MainForm
             mnuFileSaveAs.Enabled = True
             ToolBar1.Buttons.Item(2).Enabled = True
             Dim jobdir As String = bsjdirDirectory & jobname & "\"
-            If Not jobCompleted AndAlso Directory.Exists(jobdir & jobdir_rid) AndAlso _
+            If jobCompleted Then
+                ShowResults()
+            ElseIf Directory.Exists(jobdir & jobdir_rid) AndAlso _
                 Directory.GetFiles(jobdir & jobdir_rid).Length + Directory.GetFiles(jobdir & jobdir_xml).Length > 0 Then
                 sbMsg.Text = sbmInterrupted
                 btnRestart_NCBI.Enabled = True
@@ -1267,7 +1275,7 @@ Public Class MainForm
     End Sub
 
     Private Sub mnuHelpSupport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHelpSupport.Click
-        System.Diagnostics.Process.Start(SupportPage)
+        OpenDocument(SupportPage)
     End Sub
 
     ''' <summary>

@@ -592,7 +592,19 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub mnuHelpContents_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHelpContents.Click
-        System.Diagnostics.Process.Start(HelpURL)
+        OpenDocument(HelpURL)
+    End Sub
+
+    ''' <summary>
+    ''' Opens a web page or a document with the desktop's program. Mono's shell execute does not
+    ''' hand them on to the desktop here, so xdg-open is asked directly when it fails.
+    ''' </summary>
+    Private Sub OpenDocument(ByVal target As String)
+        Try
+            System.Diagnostics.Process.Start(target)
+        Catch ex As System.ComponentModel.Win32Exception
+            System.Diagnostics.Process.Start("xdg-open", """" & target & """")
+        End Try
     End Sub
 
     Private Sub mnuHelpRegister_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHelpRegister.Click
@@ -700,40 +712,52 @@ Partial Public Class MainForm
 
                     Case 0 'ID column
 
-                        If radNCBI.Checked Or radLocal.Checked Then
-                            'Go to Entrez link if NCBI radiobutton is selected or Blast is run locally                           
-                            EntrezLink = Entrez
-                            If HitDef(myHitTestInfo.Row) <> noGID_def Then
-                                hid = HitId(myHitTestInfo.Row)
-                                hid = hid.Replace("gi|", "")
-                                hid = hid.Substring(0, hid.IndexOf("|"))
-                                If program = "blastn" Or program = "tblastn" Or program = "tblastx" Then
-                                    EntrezLink += "&db=Nucleotide&dopt=GenBank"
-                                Else
-                                    EntrezLink += "&db=Protein&dopt=GenPept"
-                                End If
-                                EntrezLink += "&list_uids=" + Uri.EscapeDataString(hid)
-                                System.Diagnostics.Process.Start(EntrezLink)
-                            End If
-
-                        ElseIf radEBIWU.Checked Then
-
-                            hid = Uri.EscapeDataString(HitId(myHitTestInfo.Row))
-                            dbname = cbDbname_NCBI.SelectedItem
-
-                            If dbname.Substring(0, 3) = "uni" Then
-                                EntrezLink = EBIViewerUni + hid
-                            ElseIf dbname = "pdb" Or dbname = "prints" Or dbname = "ipi" Or dbname = "swissprot" Then
-                                EntrezLink = EBIViewer + dbname + "-id:" + hid + "]"
-                            Else
-                                EntrezLink = "http://srs.ebi.ac.uk/srsbin/cgi-bin/wgetz?-e+-noSession+[embl-id:" + hid + "]"
-                            End If
-                            System.Diagnostics.Process.Start(EntrezLink)
-                        End If
+                        OpenHitLink(myHitTestInfo.Row)
                 End Select
         End Select
 
 
+    End Sub
+
+    ''' <summary>
+    ''' Opens the database entry of hit row: Entrez for NCBI and Local searches, the EBI viewer for
+    ''' EBI.
+    ''' </summary>
+    Private Sub OpenHitLink(ByVal row As Integer)
+        Dim EntrezLink As String
+        Dim hid As String
+        Dim dbname As String
+
+        If radNCBI.Checked Or radLocal.Checked Then
+            'Go to Entrez link if NCBI radiobutton is selected or Blast is run locally                           
+            EntrezLink = Entrez
+            If HitDef(row) <> noGID_def Then
+                hid = HitId(row)
+                hid = hid.Replace("gi|", "")
+                hid = hid.Substring(0, hid.IndexOf("|"))
+                If program = "blastn" Or program = "tblastn" Or program = "tblastx" Then
+                    EntrezLink += "&db=Nucleotide&dopt=GenBank"
+                Else
+                    EntrezLink += "&db=Protein&dopt=GenPept"
+                End If
+                EntrezLink += "&list_uids=" + Uri.EscapeDataString(hid)
+                OpenDocument(EntrezLink)
+            End If
+
+        ElseIf radEBIWU.Checked Then
+
+            hid = Uri.EscapeDataString(HitId(row))
+            dbname = cbDbname_NCBI.SelectedItem
+
+            If dbname.Substring(0, 3) = "uni" Then
+                EntrezLink = EBIViewerUni + hid
+            ElseIf dbname = "pdb" Or dbname = "prints" Or dbname = "ipi" Or dbname = "swissprot" Then
+                EntrezLink = EBIViewer + dbname + "-id:" + hid + "]"
+            Else
+                EntrezLink = "http://srs.ebi.ac.uk/srsbin/cgi-bin/wgetz?-e+-noSession+[embl-id:" + hid + "]"
+            End If
+            OpenDocument(EntrezLink)
+        End If
     End Sub
 
 End Class

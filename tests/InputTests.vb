@@ -10,10 +10,14 @@ Public Class InputTests
                                   dnaPrograms = f.radBlastn_NCBI.Enabled And f.radBlastx_NCBI.Enabled And f.radTblastx_NCBI.Enabled
                                   proteinPrograms = f.radBlastp_NCBI.Enabled Or f.radTblastn_NCBI.Enabled
                                   dnaSubmit = f.btnSubmit_NCBI.Enabled And f.mnuJobSubmit.Enabled
+                                  f.tbxSeq.Focus()
                                   f.tbxSeq.Text &= ">p1" & vbLf & "MKWVTFISLLFLFSSAYS" & vbLf
                                   mixedSubmit = f.btnSubmit_NCBI.Enabled
+                                  f.cbDbname_NCBI.Focus()
+                                  f.tbxSeq.Focus()
                                   f.tbxSeq.Text = ">x" & vbLf & "ACGT123" & vbLf
                                   invalidSubmit = f.btnSubmit_NCBI.Enabled
+                                  f.cbDbname_NCBI.Focus()
                                   f.tbxSeq.Text = ""
                                   f.Close()
                               End Sub)
