@@ -154,16 +154,17 @@ Partial Public Class DBDownloadForm
         ProgressBar1.Value = 0
 
         Dim Handle1 As Long
-        Handle1 = InternetOpen("BS2 Ftp", INTERNET_OPEN_TYPE_DIRECT, vbNullString, vbNullString, 0)
-        iHand = InternetOpenUrl(Handle1, NCBIftpurl, vbNullString, 0, INTERNET_FLAG_RELOAD Or INTERNET_FLAG_NO_CACHE_WRITE Or INTERNET_FLAG_KEEP_CONNECTION, 0)
+        ' "" stands for no string: Mono cannot hand a null string to a Declare's ByVal String.
+        Handle1 = InternetOpen("BS2 Ftp", INTERNET_OPEN_TYPE_DIRECT, "", "", 0)
+        iHand = InternetOpenUrl(Handle1, NCBIftpurl, "", 0, INTERNET_FLAG_RELOAD Or INTERNET_FLAG_NO_CACHE_WRITE Or INTERNET_FLAG_KEEP_CONNECTION, 0)
         ' A zero handle means the direct connection failed, so the listing is tried again through
         ' the system's preconfigured proxy. FtpProxyEnabled then picks the proxy parser in
         ' Extract_fileInfo.
         If iHand = 0 Then
             InternetCloseHandle(Handle1)
             FtpProxyEnabled = True
-            Handle1 = InternetOpen("BS2 Ftp", INTERNET_OPEN_TYPE_PRECONFIG, vbNullString, vbNullString, 0)
-            iHand = InternetOpenUrl(Handle1, NCBIftpurl, vbNullString, 0, INTERNET_FLAG_RELOAD Or INTERNET_FLAG_NO_CACHE_WRITE Or INTERNET_FLAG_KEEP_CONNECTION, 0)
+            Handle1 = InternetOpen("BS2 Ftp", INTERNET_OPEN_TYPE_PRECONFIG, "", "", 0)
+            iHand = InternetOpenUrl(Handle1, NCBIftpurl, "", 0, INTERNET_FLAG_RELOAD Or INTERNET_FLAG_NO_CACHE_WRITE Or INTERNET_FLAG_KEEP_CONNECTION, 0)
         End If
         If iHand = 0 Then
             MsgBox("FTP access failed.  Please try later.", 16, "BlastStation2")
@@ -355,8 +356,27 @@ Partial Public Class DBDownloadForm
         End If
     End Sub
 
+    ''' <summary>
+    ''' Downloads the selected archive into DB_directory on dThread (DTask.download), with Timer1
+    ''' showing its progress; Finish or btnCancel_Click puts the buttons back.
+    ''' </summary>
     Private Sub btnDownload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Throw New NotImplementedException("issue 7")
+        If ListView1.SelectedItems.Count = 0 Then Exit Sub
+        Dim item As ListViewItem = ListView1.SelectedItems(0)
+        shortfilename = item.Text
+        filename = Startup.BSForm.DB_directory & "\" & shortfilename
+        filesize = dbsize(item.Index)
+        DTask.url = NCBIftpurl & shortfilename
+        DTask.fn = filename
+        DTask.FtpProxyEnabled = FtpProxyEnabled
+        ProgressBar1.Value = 0
+        btnDownload.Enabled = False
+        btnCancel.Enabled = True
+        btnClose.Enabled = False
+        dThread = New Thread(AddressOf DTask.download)
+        dThread.IsBackground = True
+        dThread.Start()
+        Timer1.Enabled = True
     End Sub
 
 End Class

@@ -119,13 +119,14 @@ Public Class DBDownloadTask
 
         Try
 
+            ' "" stands for no string: Mono cannot hand a null string to a Declare's ByVal String.
             If FtpProxyEnabled Then
-                hInternetSession = InternetOpen("BS2 Ftp", 0, Nothing, Nothing, 0)
+                hInternetSession = InternetOpen("BS2 Ftp", 0, "", "", 0)
             Else
-                hInternetSession = InternetOpen("BS2 Ftp", 1, Nothing, Nothing, 0)
+                hInternetSession = InternetOpen("BS2 Ftp", 1, "", "", 0)
             End If
 
-            handle = InternetOpenUrl(CInt(hInternetSession), url, Nothing, 0, _
+            handle = InternetOpenUrl(CInt(hInternetSession), url, "", 0, _
                                 INTERNET_FLAG_RELOAD Or INTERNET_FLAG_NO_CACHE_WRITE Or INTERNET_FLAG_KEEP_CONNECTION, _
                                 0)
 

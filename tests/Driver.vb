@@ -36,7 +36,7 @@ Public Class Driver
     ''' <summary>Runs action once condition holds (checked on every tick).</summary>
     Public Function [When](ByVal condition As Func(Of Boolean), ByVal action As Action) As Driver
         steps.Add(New KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form))(
-            Function(f) TypeOf f Is MainForm AndAlso condition(), Sub(f) action()))
+            Function(f) condition(), Sub(f) action()))
         Return Me
     End Function
 
@@ -88,9 +88,12 @@ Public Class Driver
         Return CStr(field.GetValue(f))
     End Function
 
+    Private failed As Boolean
+
+    ''' <summary>Every step ran, and none failed.</summary>
     Public ReadOnly Property Done As Boolean
         Get
-            Return steps.Count = 0
+            Return steps.Count = 0 And Not failed
         End Get
     End Property
 
@@ -103,22 +106,20 @@ Public Class Driver
             Dim text As String = MessageText(f)
             If text IsNot Nothing AndAlso Not Messages.Contains(text) Then Messages.Add(text)
         Next
-        If steps.Count > 0 Then
-            For i As Integer = shown.Count - 1 To 0 Step -1
-                If steps(0).Key(shown(i)) Then
-                    Dim act As Action(Of Form) = steps(0).Value
-                    steps.RemoveAt(0)
-                    ' Run after this tick, so a dialog the action opens gets its own ticks.
-                    shown(i).BeginInvoke(New Action(Of Form)(Sub(f)
-                                                                 Try
-                                                                     act(f)
-                                                                 Catch ex As Exception
-                                                                     Messages.Add(ex.ToString())
-                                                                 End Try
-                                                             End Sub), shown(i))
-                    Return
-                End If
-            Next
+        ' Only the newest form shown takes a step, as only the topmost dialog takes a user's input.
+        If steps.Count > 0 AndAlso shown.Count > 0 AndAlso steps(0).Key(shown(shown.Count - 1)) Then
+            Dim act As Action(Of Form) = steps(0).Value
+            steps.RemoveAt(0)
+            ' Run after this tick, so a dialog the action opens gets its own ticks.
+            shown(shown.Count - 1).BeginInvoke(New Action(Of Form)(Sub(f)
+                                                                       Try
+                                                                           act(f)
+                                                                       Catch ex As Exception
+                                                                           failed = True
+                                                                           Messages.Add(ex.ToString())
+                                                                       End Try
+                                                                   End Sub), shown(shown.Count - 1))
+            Return
         End If
         If (DateTime.Now - started).TotalSeconds > LimitSeconds Then
             For Each f As Form In shown
