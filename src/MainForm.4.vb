@@ -376,18 +376,16 @@ Partial Public Class MainForm
         Return total
     End Function
 
-    Private Sub docToPrint_BeginPrint(ByVal sender As Object, ByVal e As PrintEventArgs)
-        CurrPage = 0
-        growPageNum = 0
-        rowPageNum = 0
-        colPageNum = 0
-    End Sub
-
     ''' <summary>
     ''' One printed page: the graph pages first, then the table pages.
     ''' </summary>
     Private Sub PrintPages(ByVal sender As Object, ByVal e As PrintPageEventArgs)
-        If CurrPage = 0 Then docToPrint_BeginPrint(sender, Nothing)
+        If CurrPage = 0 Then
+            ' The first page of a printout.
+            growPageNum = 0
+            rowPageNum = 0
+            colPageNum = 0
+        End If
         CurrPage = growPageNum + rowPageNum + colPageNum * NumPagesRow + 1
         If growPageNum < gNumPagesRow Then
             PrintGraph(sender, e)
