@@ -581,7 +581,6 @@ Partial Public Class MainForm
             work = AddressOf Task.SubmitJob
         End If
         numThread = Math.Max(1, Math.Min(threads, count - numFinished))
-        d1 = DateTime.Now
         sbMsg.Text = sbmRunning
         For i As Integer = 0 To numThread - 1
             searchThread(i) = New Thread(work)
@@ -710,10 +709,10 @@ Partial Public Class MainForm
             Exit Sub
         End If
         If num = 0 Then
-            sec1 = Environment.TickCount
+            d1 = DateTime.Now
         ElseIf Not btnCancel_NCBI.Enabled Then
             If num = 1 Then
-                sbMsg.Text = "    NCBI answered in " & CStr((Environment.TickCount - sec1) \ 1000) & " s"
+                sbMsg.Text = "    NCBI answered in " & CStr(CInt((DateTime.Now - d1).TotalSeconds)) & " s"
             Else
                 sbMsg.Text = "    NCBI is not answering"
             End If

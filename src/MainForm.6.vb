@@ -697,10 +697,7 @@ Partial Public Class MainForm
 
     Private Sub DataGrid1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles DataGrid1.MouseUp
 
-        Dim EntrezLink As String
         Dim myHitTestInfo As DataGrid.HitTestInfo
-        Dim hid As String
-        Dim dbname As String
 
         myHitTestInfo = DataGrid1.HitTest(e.X, e.Y)
 
