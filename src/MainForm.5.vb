@@ -325,6 +325,21 @@ Public Class MainForm
         Dim scfont As System.Drawing.Font = New System.Drawing.Font(fastaFontface, fastaFontsize)
         tbxSeq.Font = scfont
 
+        default_directory = Environment.GetFolderPath(System.Environment.SpecialFolder.MyDocuments) & "\BlastStation Jobs\bsj\"
+        bsjdirDirectory = Environment.GetFolderPath(System.Environment.SpecialFolder.MyDocuments) & "\BlastStation Jobs\bsjdir\"
+
+        DB_directory = Environment.GetFolderPath(System.Environment.SpecialFolder.MyDocuments) & "\BlastStationDB"
+        ' On entry gotodbbat holds only a file name, and this turns it into a full path. A second
+        ' run would prefix the folder twice.
+        gotodbbat = DB_directory & gotodbbat
+        ' The batch file is overwritten at every start. It moves into the database folder and sets
+        ' BLASTDB and BLASTMAT, quoting both paths because they may contain spaces.
+        Dim sWriter As New StreamWriter(gotodbbat)
+        sWriter.WriteLine("cd " & DB_directory)
+        sWriter.WriteLine("set BLASTDB=""" & DB_directory & """")
+        sWriter.WriteLine("set BLASTMAT=""" & LocalBlastData & """")
+        sWriter.Close()
+
         '20071204 bug
         Dim args As String()
 
@@ -341,21 +356,6 @@ Public Class MainForm
                 End If
             Next
         End If
-
-        default_directory = Environment.GetFolderPath(System.Environment.SpecialFolder.MyDocuments) & "\BlastStation Jobs\bsj\"
-        bsjdirDirectory = Environment.GetFolderPath(System.Environment.SpecialFolder.MyDocuments) & "\BlastStation Jobs\bsjdir\"
-
-        DB_directory = Environment.GetFolderPath(System.Environment.SpecialFolder.MyDocuments) & "\BlastStationDB"
-        ' On entry gotodbbat holds only a file name, and this turns it into a full path. A second
-        ' run would prefix the folder twice.
-        gotodbbat = DB_directory & gotodbbat
-        ' The batch file is overwritten at every start. It moves into the database folder and sets
-        ' BLASTDB and BLASTMAT, quoting both paths because they may contain spaces.
-        Dim sWriter As New StreamWriter(gotodbbat)
-        sWriter.WriteLine("cd " & DB_directory)
-        sWriter.WriteLine("set BLASTDB=""" & DB_directory & """")
-        sWriter.WriteLine("set BLASTMAT=""" & LocalBlastData & """")
-        sWriter.Close()
     End Sub
 
     Private Sub CreateBSDir()

@@ -65,6 +65,37 @@ Public Class JobTests
         Assert.Equal(String.Join("|", "ebijob - BlastStation2", dna, True, True, "emnew", "identity.4.4", 100), ebi)
     End Sub
 
+    <Runtime.InteropServices.DllImport("__Internal")>
+    Private Shared Function mono_runtime_set_main_args(ByVal argc As Integer, ByVal argv() As String) As Integer
+    End Function
+
+    <Fact>
+    Public Sub LocalJobNamedOnTheCommandLineOpensWithItsResults()
+        Using d As New Driver
+            d.Trial()
+            SearchTests.Submit(d, SearchTests.Query("protein.fasta", 5, 0, 120, "p1"), Function(f) f.radLocal, "cmdjob")
+            d.Answer("Search is completed.", DialogResult.No)
+            d.On(Of MainForm)(Sub(f) f.Close())
+            Startup.Main(New String() {})
+            Assert.True(d.Done, String.Join(" | ", d.Messages))
+        End Using
+        ' The program reads its command line itself: set it as the start command passes a job file.
+        Dim job As String = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "/BlastStation Jobs/bsj/cmdjob.bsp"
+        mono_runtime_set_main_args(2, New String() {Environment.GetCommandLineArgs()(0), job.Replace("/", "\")})
+        Dim opened As String = Nothing
+        Using d As New Driver
+            d.Trial()
+            d.On(Of MainForm)(Sub(f)
+                                  opened = String.Join("|", f.Text, f.radLocal.Checked, f.cbDbname_NCBI.SelectedItem, f.TabControl1.SelectedTab.Text,
+                                                       CType(f.DataGrid1.DataSource, DataTable).Rows(0)("ID"))
+                                  f.Close()
+                              End Sub)
+            Startup.Main(New String() {})
+            Assert.True(d.Done, String.Join(" | ", d.Messages))
+        End Using
+        Assert.Equal("cmdjob - BlastStation2|True|standin_protein|Results|sp|XP0005.1|", opened)
+    End Sub
+
     <Fact>
     Public Sub ClosingAChangedJobAsksToSave()
         Dim stayed As Boolean
