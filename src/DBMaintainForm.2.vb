@@ -35,7 +35,7 @@ Partial Public Class DBMaintainForm
         OpenFileDialog1.FilterIndex = 1
         OpenFileDialog1.InitialDirectory = Startup.BSForm.DB_directory
         If OpenFileDialog1.ShowDialog() = DialogResult.OK Then
-            filename = OpenFileDialog1.FileName
+            filename = OpenFileDialog1.FileName.Replace("/", "\")
             ' Keeps the name without folder or extension, e.g. C:\db\ecoli.nsq gives ecoli.
             Dim selectdb As String = filename.Substring(filename.LastIndexOf("\") + 1)
             selectdb = selectdb.Substring(0, selectdb.LastIndexOf("."))

@@ -38,7 +38,7 @@ Public Class FormatdbForm
         OpenFileDialog1.RestoreDirectory = True
 
         If OpenFileDialog1.ShowDialog() = DialogResult.OK Then
-            filename = OpenFileDialog1.FileName
+            filename = OpenFileDialog1.FileName.Replace("/", "\")
             StatusBar1.Text = "     " + TrimPath(filename) + " is selected"
             btnCreate.Enabled = True
             Dim dbname As String
