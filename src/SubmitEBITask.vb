@@ -85,10 +85,13 @@ Public Class SubmitEBITask
                 newRID = True
                 myRID = myEBIWUBlast.runWUBlast(EBIWUBlastparams, New EBIWUBlast.data() {AddData})
                 WriteRID(ret, myRID)
-            Catch e As System.Net.WebException
+            Catch e As Exception When Abandoned(myEBIWUBlast)
+            Catch e As System.Net.WebException When Not SubmitTask.Aborting()
                 RaiseEvent RaiseErr(1, ret)
                 Thread.Sleep(ErrWaitTime)
                 Exit Sub
+            Catch e As Exception
+                If Not SubmitTask.Aborting() Then Throw
             End Try
 
             If newRID = True Then
@@ -179,12 +182,17 @@ Public Class SubmitEBITask
         status = "RUNNING"
         ' Polls with no pause between calls. Any status other than "RUNNING" ends the wait and
         ' results are fetched.
-        While status = "RUNNING"
-            status = myEBIWUBlast.checkStatus(myRID)
-        End While
+        Try
+            While status = "RUNNING"
+                status = myEBIWUBlast.checkStatus(myRID)
+            End While
 
-        'we are done!
-        myWSFile = myEBIWUBlast.getResults(myRID)
+            'we are done!
+            myWSFile = myEBIWUBlast.getResults(myRID)
+        Catch ex As Exception When Abandoned(myEBIWUBlast)
+        Catch ex As Exception
+            If Not SubmitTask.Aborting() Then Throw
+        End Try
 
 
         Dim sw As System.IO.StreamWriter
@@ -219,6 +227,7 @@ Public Class SubmitEBITask
                     sw.Close()
                 End If
             Next
+        Catch ex As Exception When Abandoned(myEBIWUBlast)
         Catch ex As Exception
             GetResults = False
             Exit Function
@@ -226,6 +235,17 @@ Public Class SubmitEBITask
 
         GetResults = True
     End Function
+    ''' <summary>
+    ''' On a cancelled search's thread, aborts the service's pending call so that its connection is
+    ''' free for a resumed search. Run as a Catch filter, before the service's own Finally forgets
+    ''' the call; it never takes the exception, which the typed Catch after it ends (the abort goes
+    ''' on at the end of a typed Catch, not of a filtered one).
+    ''' </summary>
+    Private Shared Function Abandoned(ByVal service As EBIWUBlast.WSWUBlastService) As Boolean
+        If SubmitTask.Aborting() Then service.Abort()
+        Return False
+    End Function
+
     Private Function WriteRID(ByVal job As Integer, ByVal RID As String) As Boolean
         Dim filename As String
         Dim sw As System.IO.StreamWriter

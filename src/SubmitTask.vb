@@ -83,10 +83,12 @@ Public Class SubmitTask
             Dim postdataBytes As Byte() = System.Text.Encoding.ASCII.GetBytes(postdata)
 
 
+            Dim request As WebRequest = Nothing
+            Dim response As WebResponse = Nothing
             Try
                 m = True
 
-                Dim request As WebRequest = WebRequest.Create(BlastCgi)
+                request = WebRequest.Create(BlastCgi)
                 request.Method = "POST"
                 request.ContentType = "application/x-www-form-urlencoded"
                 request.ContentLength = postdataBytes.Length
@@ -97,7 +99,7 @@ Public Class SubmitTask
                 ' This 5 s limit covers GetResponse; the request stream above was opened before it
                 ' was set.
                 request.Timeout = timeout
-                Dim response As WebResponse = request.GetResponse()
+                response = request.GetResponse()
                 Dim responseStream As Stream = response.GetResponseStream()
                 Dim reader As New StreamReader(responseStream)
 
@@ -107,11 +109,14 @@ Public Class SubmitTask
                 ' leaves it on disk.
                 RemoveData(ret)
 
-            Catch ex As System.Net.WebException
+            Catch ex As System.Net.WebException When Not Aborting()
                 ' Only WebException is caught here; the job's FASTA file stays and the run stops.
                 RaiseEvent RaiseErr(1, ret)
                 Threading.Thread.Sleep(ThreadSleepTime)
                 Exit Sub
+            Catch ex As Exception
+                If Not Aborting() Then Throw
+                Release(request, response)
             End Try
 
             If m Then
@@ -381,14 +386,15 @@ keeptry:
     ''' </summary>
     Public Function Probe(ByVal form As Integer, ByVal RID As String) As String
         Dim data, fmttype As String
+        Dim request As WebRequest = Nothing
+        Dim response As WebResponse = Nothing
         Try
             If form = 0 Then
                 fmttype = "XML"
             Else
                 fmttype = "HTML"
             End If
-            Dim request As WebRequest = WebRequest.Create(BlastCgi)
-            Dim response As WebResponse
+            request = WebRequest.Create(BlastCgi)
             Dim reader As StreamReader
             Dim postdata As String = "CMD=get&FORMAT_TYPE=" & fmttype & "&RID=" & RID
 
@@ -407,17 +413,22 @@ keeptry:
             reader = New StreamReader(responseStream)
             data = reader.ReadToEnd()
             reader.Close()
-        Catch ex As System.Net.WebException
+        Catch ex As System.Net.WebException When Not Aborting()
             RaiseEvent RaiseErr(1, 0)
             Threading.Thread.Sleep(ThreadSleepTime)
+        Catch ex As Exception
+            If Not Aborting() Then Throw
+            Release(request, response)
         End Try
         Return data
     End Function
     Private Sub DeleteJob(ByVal RID As String)
+        Dim request As WebRequest = Nothing
+        Dim response As WebResponse = Nothing
         Try
             Dim postdata As String = "CMD=Delete&RID=" & RID
             Dim postdataBytes As Byte() = System.Text.Encoding.ASCII.GetBytes(postdata)
-            Dim request As WebRequest = WebRequest.Create(BlastCgi)
+            request = WebRequest.Create(BlastCgi)
             ' Set the request object to the POST method and to the content type.
             request.Method = "POST"
             request.ContentType = "application/x-www-form-urlencoded"
@@ -426,15 +437,36 @@ keeptry:
             requestStream.Write(postdataBytes, 0, postdataBytes.Length)
             requestStream.Close()
             ' Obtain the response
-            Dim response As WebResponse = request.GetResponse()
+            response = request.GetResponse()
             Dim responseStream As Stream = response.GetResponseStream()
             Dim reader As New StreamReader(responseStream)
             ' read the response in
             Dim data As String = reader.ReadToEnd()
             ' close the reader
             reader.Close()
-        Catch ex As System.Net.WebException
+        Catch ex As System.Net.WebException When Not Aborting()
+        Catch ex As Exception
+            If Not Aborting() Then Throw
+            Release(request, response)
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' True on a search thread that StopSearch aborts. Mono hands the ThreadAbortException of a
+    ''' thread waiting on a web request over inside a WebException, which is then no connection
+    ''' failure. A typed Catch that takes it lets the abort go on at its end; one with a When
+    ''' filter would not.
+    ''' </summary>
+    Friend Shared Function Aborting() As Boolean
+        Return (Threading.Thread.CurrentThread.ThreadState And Threading.ThreadState.AbortRequested) <> 0
+    End Function
+
+    ''' <summary>
+    ''' A cancelled request gives its connection back, so that a resumed search finds one free.
+    ''' </summary>
+    Private Shared Sub Release(ByVal request As WebRequest, ByVal response As WebResponse)
+        If Not response Is Nothing Then response.Close()
+        If Not request Is Nothing Then request.Abort()
     End Sub
     ''' <summary>
     ''' The last line containing "Status" wins; Nothing when no line contains it.

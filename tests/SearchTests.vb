@@ -108,6 +108,54 @@ Public Class SearchTests
         Assert.Equal(first, File.GetLastWriteTime(JobDir("resume") & "XML/0.xml"))
     End Sub
 
+    ''' <summary>
+    ''' Cancels a search while its requests wait on a server that does not answer (every connection
+    ''' to the proxy held), then resumes it in the same run: it must end with every query's result and
+    ''' no error message.
+    ''' </summary>
+    Private Shared Sub CancelWithRequestsOpenAndResume(ByVal fasta As String, ByVal count As Integer, ByVal machine As Func(Of MainForm, RadioButton), ByVal name As String)
+        Dim queries As String = ""
+        For n As Integer = 1 To count
+            queries &= Query(fasta, n, 0, 120, "q" & n)
+        Next
+        Dim settings As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Internet Settings")
+        Dim proxy As New Relay(CStr(settings.GetValue("ProxyServer")))
+        settings.SetValue("ProxyServer", proxy.Address)
+        Dim status As String = Nothing
+        Using d As New Driver
+            ' Well within the 100 s after which the web service's own time-out would free a connection.
+            d.LimitSeconds = 60
+            d.Trial()
+            d.On(Of MainForm)(Sub(f) proxy.Hold = True)
+            Submit(d, queries, machine, name)
+            d.When(Function() proxy.Held = 2, Sub()
+                                                  proxy.Hold = False
+                                                  Startup.BSForm.btnCancel_NCBI.PerformClick()
+                                              End Sub)
+            d.When(Function() Startup.BSForm.btnRestart_NCBI.Enabled, Sub() Startup.BSForm.btnRestart_NCBI.PerformClick())
+            d.Answer("Search is completed.", DialogResult.No)
+            d.On(Of MainForm)(Sub(f)
+                                  status = f.sbFinished.Text & "|" & f.sbMsg.Text
+                                  f.Close()
+                              End Sub)
+            Startup.Main(New String() {})
+            Assert.True(d.Done, String.Join(" | ", d.Messages))
+            Assert.Empty(d.Messages.Where(Function(m) m.Contains("This job is aborted.")))
+        End Using
+        Assert.Equal("Finished " & count & "|    Search completed", status)
+        Assert.Equal(count, Directory.GetFiles(JobDir(name) & "XML").Length)
+    End Sub
+
+    <Fact>
+    Public Sub NcbiSearchCancelledWithRequestsOpenResumesToTheEnd()
+        CancelWithRequestsOpenAndResume("dna.fasta", 4, Function(f) f.radNCBI, "held")
+    End Sub
+
+    <Fact>
+    Public Sub EbiSearchCancelledWithRequestsOpenResumesToTheEnd()
+        CancelWithRequestsOpenAndResume("protein.fasta", 3, Function(f) f.radEBIWU, "heldebi")
+    End Sub
+
     <Fact>
     Public Sub SearchWithTheServerStoppedIsAborted()
         Registry.CurrentUser.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Internet Settings").SetValue("ProxyServer", "127.0.0.1:1")
@@ -142,5 +190,59 @@ Public Class SearchTests
         End Using
         Assert.Matches("NCBI answered in \d+ s", report)
     End Sub
+
+    ''' <summary>
+    ''' A relay set as the program's proxy in front of the stand-in server. A connection that carries
+    ''' a request while Hold is set is held: nothing more of it is passed on and it is never answered,
+    ''' as by a server that does not answer. Held counts the connections held.
+    ''' </summary>
+    Private Class Relay
+        Private ReadOnly listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        Public Hold As Boolean
+        Public Held As Integer
+
+        Public Sub New(ByVal server As String)
+            listener.Start()
+            Start(Sub()
+                      Do
+                          Dim client As Net.Sockets.TcpClient = listener.AcceptTcpClient()
+                          Dim upstream As New Net.Sockets.TcpClient(server.Split(":"c)(0), CInt(server.Split(":"c)(1)))
+                          Start(Sub() Pass(client, upstream, True))
+                          Start(Sub() Pass(upstream, client, False))
+                      Loop
+                  End Sub)
+        End Sub
+
+        Public ReadOnly Property Address As String
+            Get
+                Return "127.0.0.1:" & CType(listener.LocalEndpoint, Net.IPEndPoint).Port
+            End Get
+        End Property
+
+        Private Shared Sub Start(ByVal work As Action)
+            Dim t As New Threading.Thread(Sub() work())
+            t.IsBackground = True
+            t.Start()
+        End Sub
+
+        Private Sub Pass(ByVal source As Net.Sockets.TcpClient, ByVal target As Net.Sockets.TcpClient, ByVal request As Boolean)
+            Dim buffer(65535) As Byte
+            Dim kept As Boolean
+            Try
+                Do
+                    Dim n As Integer = source.GetStream().Read(buffer, 0, buffer.Length)
+                    If n <= 0 Then Exit Do
+                    If request And Hold And Not kept Then
+                        kept = True
+                        Threading.Interlocked.Increment(Held)
+                    End If
+                    If Not kept Then target.GetStream().Write(buffer, 0, n)
+                Loop
+            Catch ex As IO.IOException
+            End Try
+            source.Close()
+            target.Close()
+        End Sub
+    End Class
 
 End Class
