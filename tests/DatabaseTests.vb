@@ -68,13 +68,10 @@ Public Class DatabaseTests
                                       f.btnOK.PerformClick()
                                   End Sub)
             d.On(Of MainForm)(Sub(f)
-                                  f.tbxSeq.Text = SearchTests.Query("dna.fasta", 4, 100, 200, "q")
                                   f.radLocal.Checked = True
                                   f.cbDbname_NCBI.SelectedItem = "mydb"
-                                  f.btnSubmit_NCBI.PerformClick()
                               End Sub)
-            d.Answer("About to save job before search.", DialogResult.Yes)
-            d.FileDialog(Function() Startup.BSForm.SaveFileDialog1, "mine")
+            SearchTests.Submit(d, SearchTests.Query("dna.fasta", 4, 100, 200, "q"), Function(f) f.radLocal, "mine")
             d.Answer("Search is completed.", DialogResult.No)
             d.On(Of MainForm)(Sub(f) f.Close())
             Startup.Main(New String() {})
