@@ -488,7 +488,6 @@ Partial Class MainForm
         'cbDbname_NCBI
         '
         Me.cbDbname_NCBI.AllowDrop = True
-        Me.cbDbname_NCBI.ItemHeight = 13
         Me.cbDbname_NCBI.Items.AddRange(New Object() {"nr"})
         Me.cbDbname_NCBI.Location = New System.Drawing.Point(88, 182)
         Me.cbDbname_NCBI.Name = "cbDbname_NCBI"
