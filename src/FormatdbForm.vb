@@ -174,7 +174,7 @@ Public Class FormatdbForm
         Dim files() As String = CType(e.Data.GetData( _
             DataFormats.FileDrop, False), String())
         ' multiple file may be dragged to icon, just taking first one
-        filename = files(0)
+        filename = files(0).Replace("/", "\")
         StatusBar1.Text = "     " + TrimPath(filename) + " is selected"
         btnCreate.Enabled = True
         Dim dbname As String

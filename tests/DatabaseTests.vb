@@ -41,12 +41,18 @@ Public Class DatabaseTests
         Assert.Contains("pdbnt", local)
     End Sub
 
-    ''' <summary>Tools > Create DB on file: the suggested name and status kept, then Create as name.</summary>
-    Private Shared Function Create(ByVal d As Driver, ByVal file As String, ByVal name As String, ByVal suggested As List(Of String)) As Driver
+    ''' <summary>
+    ''' Tools > Create DB on file, picked in the dialog or dropped on the window: the suggested name
+    ''' and status kept, then Create as name.
+    ''' </summary>
+    Private Shared Function Create(ByVal d As Driver, ByVal file As String, ByVal name As String, ByVal suggested As List(Of String), Optional ByVal drop As Boolean = False) As Driver
         d.On(Of MainForm)(Sub(f) f.mnuToolDBCreate.PerformClick())
-        d.On(Of FormatdbForm)(Sub(f) f.btnSelect.PerformClick())
-        d.FileDialog(Function() Application.OpenForms.OfType(Of FormatdbForm).First().OpenFileDialog1, file)
+        If Not drop Then
+            d.On(Of FormatdbForm)(Sub(f) f.btnSelect.PerformClick())
+            d.FileDialog(Function() Application.OpenForms.OfType(Of FormatdbForm).First().OpenFileDialog1, file)
+        End If
         Return d.On(Of FormatdbForm)(Sub(f)
+                                         If drop Then JobTests.Drop(f, file)
                                          suggested.Add(f.txtName.Text & "|" & f.StatusBar1.Text)
                                          f.txtName.Text = name
                                          f.btnCreate.PerformClick()
@@ -81,6 +87,30 @@ Public Class DatabaseTests
         Assert.Equal("     Database is created", created)
         Assert.Contains("<Hit_id>mine2</Hit_id>", File.ReadAllText(SearchTests.JobDir("mine") & "XML/0.xml"))
         Assert.False(File.Exists(home & "/BlastStationDB/q2.fasta"))
+    End Sub
+
+    <Fact>
+    Public Sub DroppedFastaFileIsCreatedInTheDatabaseFolder()
+        Dim home As String = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
+        Directory.CreateDirectory(home & "/in")
+        File.WriteAllText(home & "/in/q2.fasta", SearchTests.Query("dna.fasta", 2, 0, 400, "mine1 first") & SearchTests.Query("dna.fasta", 4, 0, 400, "mine2 second"))
+        Dim suggested As New List(Of String)
+        Dim created As String = Nothing
+        Using d As New Driver
+            d.Trial()
+            Create(d, home & "/in/q2.fasta", "q2.fasta", suggested, True)
+            d.On(Of FormatdbForm)(Sub(f)
+                                      created = f.StatusBar1.Text
+                                      f.btnOK.PerformClick()
+                                  End Sub)
+            d.On(Of MainForm)(Sub(f) f.Close())
+            Startup.Main(New String() {})
+            Assert.True(d.Done, String.Join(" | ", d.Messages))
+            Assert.DoesNotContain(d.Messages, Function(m) m.Contains("Failed to save FASTA file"))
+        End Using
+        Assert.Equal("q2.fasta|     " & (home & "/in/q2.fasta").Replace("/", "\") & " is selected", suggested(0))
+        Assert.Equal("     Database is created", created)
+        Assert.True(File.Exists(home & "/BlastStationDB/q2.fasta.nsq"))
     End Sub
 
     <Fact>

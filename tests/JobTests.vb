@@ -219,7 +219,7 @@ Public Class JobTests
     End Sub
 
     ''' <summary>Drops a file on a control as the desktop does.</summary>
-    Private Shared Sub Drop(ByVal target As Control, ByVal file As String)
+    Friend Shared Sub Drop(ByVal target As Control, ByVal file As String)
         Dim data As New DataObject(DataFormats.FileDrop, New String() {file})
         target.GetType().GetMethod("OnDragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
             .Invoke(target, New Object() {New DragEventArgs(data, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy)})
