@@ -913,7 +913,7 @@ Public Class MainForm
             If .ShowDialog() = DialogResult.OK Then
                 ' strFilename must be set before SetRootDirectory and GetJobname, which both read
                 ' it.
-                ' Mono's dialogs give "/" paths; the job code splits paths at "".
+                ' Mono's dialogs give "/" paths; the job code splits paths at "\".
                 strFilename = .FileName.Replace("/", "\")
                 Call SetRootDirectory()
                 jobname = GetJobname()
