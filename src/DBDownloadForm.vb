@@ -123,8 +123,8 @@ Partial Public Class DBDownloadForm
     Dim shortfilename As String
     Dim filesize As Long
     ''' <summary>
-    ''' Holds sizes in bytes for indexes 0 to 200, one per listed archive, in the order the items
-    ''' were added.
+    ''' Holds sizes in bytes, one per listed archive, in the order the items were added; it grows
+    ''' with the list.
     ''' </summary>
     Dim dbsize(200) As Long
 
@@ -213,6 +213,7 @@ Partial Public Class DBDownloadForm
                     r = New Regex("<A\s+[^>]*HREF\s*=\s*""" & dbname(i) & "(?<num>[\.0-9]*)tar.gz""><.+></A>\s+<A\s+[^>]*HREF\s*=\s*""" & dbname(i) & "(?<num>[\.0-9]*)tar.gz"">" & dbname(i) & "(?<num>[\.0-9]*)tar.gz</A>[\. ]+(?<month>\w+)\s+(?<day>\d+)\s+(?<year>[0-9:]+)\s+(?<size>[MKG0-9]+)", RegexOptions.IgnoreCase)
                     m = r.Match(filelist)
                     Do While m.Success
+                        If nc > UBound(dbsize) Then ReDim Preserve dbsize(nc)
                         If m.Groups("size").Value.IndexOf("G") > -1 Then
                             ' "3G" becomes 3 * 1024^3 = 3221225472 bytes.
                             dbsize(nc) = Convert.ToInt64(Regex.Replace(m.Groups("size").Value, "G", "")) * 1024 * 1024 * 1024
@@ -251,6 +252,7 @@ Partial Public Class DBDownloadForm
                 r = New Regex("(?<month>\d+)/(?<day>\d+)/(?<year>\d+)\s(?<hour>\d+):(?<min>\d+)(?<ampm>\w+)\s+(?<size>[,0-9]+)\s+<A\s+[^>]*HREF\s*=\s*""/blast/db/" + dbname(i) + "(?<num>[\.0-9]*)tar.gz"">", RegexOptions.IgnoreCase)
                 m = r.Match(filelist)
                 Do While m.Success
+                    If nc > UBound(dbsize) Then ReDim Preserve dbsize(nc)
                     dbsize(nc) = Convert.ToInt64(Regex.Replace(m.Groups("size").Value, ",", ""))
                     ' make database table
                     ListView1.Items.Add((dbname(i) & m.Groups("num").Value & "tar.gz"), nc)
@@ -346,13 +348,17 @@ Partial Public Class DBDownloadForm
     End Sub
     Private Sub UpdateStatus(ByVal num As Int32)
         ' 0 means the download started, 1 means extraction started, and any other value means it
-        ' finished.
+        ' finished, 3 that the archive could not be fetched.
         If num = 0 Then
             Start()
         ElseIf num = 1 Then
             [Extract]()
         Else
             Finish()
+            If num = 3 Then
+                Timer1.Enabled = False
+                StatusBarPanel2.Text = shortfilename & " download Failed"
+            End If
         End If
     End Sub
 

@@ -152,6 +152,14 @@ Public Class DBDownloadTask
             setp.Close()
         End Try
 
+        ' The last read of a whole download succeeds with no bytes; a failed open or read leaves
+        ' no archive to extract.
+        If Not res1 Then
+            File.Delete(fn)
+            RaiseEvent UpdateStatus(3)
+            Exit Sub
+        End If
+
         k = """" & Startup.BSForm.gotodbbat & """" & " & " & """" & minitar & """" & " -x --display-dialog=0 " & """" & """" & """" & fn & """" & """" & """"
 
         RaiseEvent UpdateStatus(1)

@@ -108,13 +108,14 @@ Public Class Detector
     End Sub
 
     ''' <summary>
-    ''' Polls until the status is READY or UNKNOWN, then deletes the job on the server. Returns
-    ''' False only when Probe returns Nothing after a network failure.
+    ''' Polls while the status is WAITING, then deletes the job on the server. Returns False when
+    ''' Probe returns Nothing after a network failure, or when the status is not READY or UNKNOWN
+    ''' (a failed search, or a reply with no status).
     ''' </summary>
     Private Function GetResults(ByVal dataNum As Integer, ByVal RID As String) As Boolean
         ' retrieve blast result
         Dim status As String = "WAITING"
-        While Not (String.Equals(status, "READY") OrElse String.Equals(status, "UNKNOWN"))
+        While String.Equals(status, "WAITING")
             ' Form 1 asks for the HTML reply.
             Dim res As String = Probe(1, RID)
             If res Is Nothing Then
@@ -130,7 +131,7 @@ Public Class Detector
 LP:
         End While
         DeleteJob(RID)
-        Return True
+        Return String.Equals(status, "READY") OrElse String.Equals(status, "UNKNOWN")
     End Function
 
     ''' <summary>

@@ -59,13 +59,15 @@ Public Class FormatdbForm
         ' Copy FASTA file to DB directory to avoid Japanese DOS name
         Dim dbfile As String = Startup.BSForm.DB_directory + "\" + _
                 filename.Substring(filename.LastIndexOf("\") + 1)
-        CopyFasta(filename, dbfile)
+        ' A FASTA file that is already in DB directory is used as it is: no copy, and it is kept.
+        Dim copied As Boolean = String.Compare(dbfile.Replace("/", "\"), filename, True) <> 0
+        If copied Then CopyFasta(filename, dbfile)
         ' Only the bare file name goes to -i and the error file is read from DB_directory, so the
         ' first command must leave the working directory there.
         Dim cmd As String = """" + Startup.BSForm.gotodbbat + """ & " + _
                             """" + Startup.BSForm.FormatDB + """"
         cmd += " -o T -i """ + filename.Substring(filename.LastIndexOf("\") + 1) + """"
-        cmd += " -n " + CleanArg(txtName.Text)
+        cmd += " -n """ + CleanArg(txtName.Text) + """"
         If txtTitle.Text <> "" Then
             cmd += " -t """ + CleanArg(txtTitle.Text) + """"
         End If
@@ -113,7 +115,7 @@ Public Class FormatdbForm
         Else
             StatusBar1.Text = "     Database is created"
             ' Delete the copy of FASTA
-            System.IO.File.Delete(dbfile)
+            If copied Then System.IO.File.Delete(dbfile)
         End If
     End Sub
 

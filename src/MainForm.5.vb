@@ -671,12 +671,11 @@ Public Class MainForm
         If InSaveMsg = vbYes Then
             blnSaveSuccess = SaveJob()
         End If
-        ' Yes followed by a failed save returns vbNo, so callers go on exactly as if the user had
-        ' declined to save.
+        ' Yes followed by a failed save returns vbCancel, so callers keep the unsaved job.
         If blnSaveSuccess And InSaveMsg = vbYes Then
             AskSave = vbYes
         End If
-        If InSaveMsg = vbCancel Then
+        If InSaveMsg = vbCancel Or (InSaveMsg = vbYes And Not blnSaveSuccess) Then
             AskSave = vbCancel
         End If
     End Function
@@ -920,8 +919,10 @@ Public Class MainForm
 
                 Me.Text = jobname & " - BlastStation2"
                 If SaveJobFiles() Then
-                    ' The recent-jobs menu changes only when the files were written.
+                    ' The recent-jobs menu changes only when the files were written, and the job
+                    ' counts as unchanged only then.
                     UpdateRecentJob(strFilename)
+                    EverChanged = False
                 End If
                 ' A job saved under a new name starts with no results, whether or not the save
                 ' succeeded.
@@ -930,7 +931,6 @@ Public Class MainForm
                 mnuJobView.Enabled = False
                 TabControl1.TabPages.Remove(tpResults)
                 Call ClearResults()
-                EverChanged = False
             End If
         End With
     End Sub

@@ -333,6 +333,12 @@ Module Startup
         intProxy = keyIE.GetValue("ProxyEnable")
         If intProxy = 1 Then
             GetProxyServer = keyIE.GetValue("ProxyServer", "0.0.0.0:0")
+            ' Set for each protocol ("http=host:port;ftp=host:port"), the http entry is the one for
+            ' the web requests; with none, they go direct.
+            If GetProxyServer.IndexOf("=") >= 0 Then
+                Dim httpProxy As Match = Regex.Match(GetProxyServer, "(?:^|;)\s*http=([^;]+)", RegexOptions.IgnoreCase)
+                GetProxyServer = IIf(httpProxy.Success, httpProxy.Groups(1).Value.Trim(), "0.0.0.0:0")
+            End If
         End If
 
     End Function
@@ -423,7 +429,7 @@ Module Startup
             regkey.SetValue("DetectNum", detect)
             regkey.Close() ' Close the key.
 
-            If Convert.ToSingle(langver) < Convert.ToSingle(latestVersion) Then 'New version is available
+            If New Version(langver) < New Version(latestVersion) Then 'New version is available
                 updateIt(latestVersion, language, LatestVersionSize)
             End If
 

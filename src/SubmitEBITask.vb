@@ -180,12 +180,13 @@ Public Class SubmitEBITask
 
         Dim status As String
         status = "RUNNING"
-        ' Polls with no pause between calls. Any status other than "RUNNING" ends the wait and
-        ' results are fetched.
+        ' Polls with no pause between calls while the job runs or waits in the queue (PENDING).
+        ' Results are fetched only for a job that is DONE; any other status fails the job.
         Try
-            While status = "RUNNING"
+            While status = "RUNNING" Or status = "PENDING"
                 status = myEBIWUBlast.checkStatus(myRID)
             End While
+            If status <> "DONE" Then Return False
 
             'we are done!
             myWSFile = myEBIWUBlast.getResults(myRID)
@@ -198,8 +199,8 @@ Public Class SubmitEBITask
         Dim sw As System.IO.StreamWriter
         Dim r As System.IO.StringReader
         Dim line As String
-        ' Only failures while polling or writing files give False. Exceptions from checkStatus or
-        ' getResults are not caught here.
+        ' Besides a job that is not DONE, only failures while polling or writing files give False.
+        ' Exceptions from checkStatus or getResults are not caught here.
         Try
             Dim filewrite As String
             For i = 0 To myWSFile.Length - 1

@@ -261,7 +261,8 @@ Public Class SubmitTask
     ''' <summary>
     ''' Polls the HTML report until the status leaves WAITING, then fetches the XML, corrects
     ''' identities from the HTML, saves it and deletes the RID. Returns False on network failure, a
-    ''' write failure or a status other than READY, UNKNOWN or WAITING.
+    ''' write failure, a reply that is no XML result, or a status other than READY or WAITING (a
+    ''' lost search, UNKNOWN, leaves LOST as its output).
     ''' </summary>
     Private Function GetResults(ByVal dataNum As Integer, ByVal RID As String) As Boolean
         Dim htmlstring As String
@@ -308,6 +309,7 @@ Public Class SubmitTask
                 Catch ex As Exception
                     Return False
                 End Try
+                Return False
             ElseIf String.Equals(jobStatus, "WAITING") Then
                 ' Polls once per second with no upper limit on attempts.
                 Threading.Thread.Sleep(ThreadSleepTime)
@@ -343,8 +345,8 @@ keeptry:
         ' clean up xmldata at the beginning
         While 1
             ' LoadXml rejects any text before the first "<", so leading characters are stripped
-            ' one at a time.
-            If xmlstring.Substring(0, 1) = "<" Then
+            ' one at a time; text with no "<" ends empty, which LoadXml refuses below.
+            If xmlstring = "" OrElse xmlstring.Substring(0, 1) = "<" Then
                 Exit While
             Else
                 xmlstring = xmlstring.Remove(0, 1)
@@ -354,7 +356,12 @@ keeptry:
         xmldata = New XmlDocument
         ' With no resolver, LoadXml fetches no external DTD or entity.
         xmldata.XmlResolver = Nothing
-        xmldata.LoadXml(xmlstring)
+        Try
+            xmldata.LoadXml(xmlstring)
+        Catch ex As XmlException
+            ' No XML result, such as an error page.
+            Return False
+        End Try
         Dim root As XmlElement = xmldata.DocumentElement
         nodes = root.GetElementsByTagName("Hsp_identity")
         nodes2 = root.GetElementsByTagName("Hsp_align-len")

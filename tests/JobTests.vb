@@ -96,23 +96,37 @@ Public Class JobTests
         Assert.Equal("cmdjob - BlastStation2|True|standin_protein|Results|sp|XP0005.1|", opened)
     End Sub
 
+    ''' <summary>
+    ''' Closing a changed job: Cancel keeps the window. File > New on it, saved as a job whose folder
+    ''' cannot be made (a file stands in its place): the job stays, and closing still asks.
+    ''' </summary>
     <Fact>
     Public Sub ClosingAChangedJobAsksToSave()
         Dim stayed As Boolean
+        Dim kept As String = Nothing
+        Dim jobs As String = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "/BlastStation Jobs/bsjdir/"
+        IO.Directory.CreateDirectory(jobs)
+        IO.File.WriteAllText(jobs & "clash", "")
         Using d As New Driver
             d.Trial()
             d.On(Of MainForm)(Sub(f)
                                   f.tbxSeq.Text = dna
                                   f.Close()
                                   stayed = f.Visible
+                                  f.mnuFileNew.PerformClick()
+                                  kept = f.tbxSeq.Text
                                   f.Close()
                               End Sub)
             d.Answer("Save changes?", DialogResult.Cancel)
+            d.Answer("Save changes?", DialogResult.Yes)
+            d.FileDialog(Function() Startup.BSForm.SaveFileDialog1, "clash")
+            d.Answer("Failed to save job files", DialogResult.OK)
             d.Answer("Save changes?", DialogResult.No)
             Startup.Main(New String() {})
             Assert.True(d.Done, String.Join(" | ", d.Messages))
         End Using
         Assert.True(stayed)
+        Assert.Equal(dna, kept)
     End Sub
 
     <Fact>

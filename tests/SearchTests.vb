@@ -48,20 +48,34 @@ Public Class SearchTests
         Assert.Contains("<string>Completed</string>", File.ReadAllText(JobDir("ncbi") & "../../bsj/ncbi.bsp"))
     End Sub
 
+    ''' <summary>
+    ''' One query searched at EBI; then the same with a matrix that the search at the service cannot
+    ''' use, so that the service reports the job failed.
+    ''' </summary>
     <Fact>
     Public Sub EbiSearchOfOneProteinQuery()
+        Dim text As String = Nothing
+        Dim xml As String = Nothing
         Using d As New Driver
             d.Trial()
             Submit(d, Query("protein.fasta", 3, 10, 150, "p1"), Function(f) f.radEBIWU, "ebi")
             d.Answer("Search is completed.", DialogResult.No)
+            d.On(Of MainForm)(Sub(f)
+                                  text = File.ReadAllText(JobDir("ebi") & "OUTPUT/0.txt")
+                                  xml = File.ReadAllText(JobDir("ebi") & "XML/0.xml")
+                                  f.Matrix_EBI = "blosum30"
+                                  f.btnSubmit_NCBI.PerformClick()
+                              End Sub)
+            d.Answer("Search is done before.", DialogResult.Yes)
+            d.Answer("Failed to retrieve search results." & vbCrLf & "This job is aborted.", DialogResult.OK)
             d.On(Of MainForm)(Sub(f) f.Close())
             Startup.Main(New String() {})
             Assert.True(d.Done, String.Join(" | ", d.Messages))
         End Using
-        Assert.Contains("Query= p1", File.ReadAllText(JobDir("ebi") & "OUTPUT/0.txt"))
-        Dim xml As String = File.ReadAllText(JobDir("ebi") & "XML/0.xml")
+        Assert.Contains("Query= p1", text)
         Assert.Matches("<hit number=""1"" database=""uniprot"" id=""XP0003""", xml)
         Assert.Contains("<identity>100</identity>", xml)
+        Assert.False(File.Exists(JobDir("ebi") & "XML/0.xml"))
     End Sub
 
     <Fact>
@@ -156,9 +170,25 @@ Public Class SearchTests
         CancelWithRequestsOpenAndResume("protein.fasta", 3, Function(f) f.radEBIWU, "heldebi")
     End Sub
 
+    ''' <summary>
+    ''' A search is aborted, and can be resumed, when the server is stopped; then, with NCBI answering
+    ''' each new search of the job as the next of these: the search is lost (UNKNOWN), its XML result
+    ''' is empty, its XML result is an error page.
+    ''' </summary>
     <Fact>
-    Public Sub SearchWithTheServerStoppedIsAborted()
+    Public Sub NcbiSearchWithoutAUsableResultIsAborted()
         Registry.CurrentUser.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Internet Settings").SetValue("ProxyServer", "127.0.0.1:1")
+        Dim xml() As String = {Scripted.Info("Status=UNKNOWN"), "", "<html><body><p>Service unavailable</body></html>"}
+        Dim puts As Integer = 0
+        Dim ncbi As New Scripted(Function(request)
+                                     If request.Contains("CMD=Put") Then
+                                         puts += 1
+                                         Return Scripted.Info("RID = R" & puts)
+                                     ElseIf request.Contains("FORMAT_TYPE=XML") Then
+                                         Return xml(puts - 1)
+                                     End If
+                                     Return Scripted.Info(If(puts = 1, "Status=UNKNOWN", "Status=READY"))
+                                 End Function)
         Dim resumable As Boolean
         Using d As New Driver
             d.Trial()
@@ -166,25 +196,37 @@ Public Class SearchTests
             d.Answer("Could not connect to NCBI." & vbCrLf & "This job is aborted.", DialogResult.OK)
             d.On(Of MainForm)(Sub(f)
                                   resumable = f.btnRestart_NCBI.Enabled And Not f.btnCancel_NCBI.Enabled
-                                  f.Close()
+                                  Net.WebRequest.DefaultWebProxy = New Net.WebProxy("http://" & ncbi.Address)
+                                  f.btnSubmit_NCBI.PerformClick()
                               End Sub)
+            For Each last As Boolean In New Boolean() {False, False, True}
+                d.Answer("Failed to retrieve search results." & vbCrLf & "This job is aborted.", DialogResult.OK)
+                d.On(Of MainForm)(Sub(f) If last Then f.Close() Else f.btnSubmit_NCBI.PerformClick())
+            Next
             Startup.Main(New String() {})
             Assert.True(d.Done, String.Join(" | ", d.Messages))
         End Using
         Assert.True(resumable)
+        Assert.Equal(3, puts)
+        Assert.Empty(Directory.GetFiles(JobDir("offline") & "XML"))
     End Sub
 
+    ''' <summary>The detector's probe through the stand-in, then one whose search fails at NCBI.</summary>
     <Fact>
     Public Sub DetectorProbesNcbiOnTheTimer()
         Dim report As String = Nothing
+        Dim failing As New Scripted(Function(request) Scripted.Info(If(request.Contains("CMD=put"), "RID = R1", "Status=FAILED")))
+        Dim probe As Action = Sub() Startup.BSForm.GetType().GetMethod("DetectTimerEvent", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
+                                  .Invoke(Startup.BSForm, New Object() {Nothing, EventArgs.Empty})
         Using d As New Driver
             d.Trial()
-            d.On(Of MainForm)(Sub(f) f.GetType().GetMethod("DetectTimerEvent", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
-                                  .Invoke(f, New Object() {Nothing, EventArgs.Empty}))
+            d.On(Of MainForm)(Sub(f) probe())
             d.When(Function() Startup.BSForm.sbMsg.Text <> "", Sub()
                                                                    report = Startup.BSForm.sbMsg.Text
-                                                                   Startup.BSForm.Close()
+                                                                   Net.WebRequest.DefaultWebProxy = New Net.WebProxy("http://" & failing.Address)
+                                                                   probe()
                                                                End Sub)
+            d.When(Function() Startup.BSForm.sbMsg.Text = "    NCBI is not answering", Sub() Startup.BSForm.Close())
             Startup.Main(New String() {})
             Assert.True(d.Done, String.Join(" | ", d.Messages))
         End Using

@@ -2,10 +2,13 @@ Imports Microsoft.Win32
 
 Public Class StartupTests
 
+    ''' <summary>The first start, with the user's proxy set for each protocol.</summary>
     <Fact>
     Public Sub FirstStartGivesFourteenDayTrialAndMainWindow()
         Dim reminder As String = Nothing
         Dim tab As String = Nothing
+        Dim settings As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Internet Settings")
+        settings.SetValue("ProxyServer", "ftp=127.0.0.1:1;http=" & CStr(settings.GetValue("ProxyServer")))
         Using d As New Driver
             d.On(Of ReminderForm)(Sub(f)
                                       reminder = f.lblReminder.Text
