@@ -6,6 +6,8 @@ Imports System.Windows.Forms
 ' The BSJDataGridTextBoxColumn
 Public Class BSJDataGridTextBoxColumn
     Inherits DataGridTextBoxColumn
+    ' Made once: the cell is painted at every repaint.
+    Private Shared ReadOnly highlitBack As Brush = New SolidBrush(Color.FromArgb(0, 78, 152))
     Protected Overloads Overrides Sub Paint(ByVal g As Graphics, ByVal bounds As Rectangle, ByVal source As CurrencyManager, ByVal rowNum As Integer, ByVal backBrush As Brush, ByVal foreBrush As Brush, ByVal alignToRight As Boolean)
         ' The game type is the text after the first "-" in the mapping name, so "Score-2"
         ' gives 2. With no "-", the whole name is converted, and non-numeric text throws.
@@ -14,8 +16,8 @@ Public Class BSJDataGridTextBoxColumn
         ' column 7, and only in the current row.
         If CBool(MyBase.DataGridTableStyle.DataGrid.CurrentCell.RowNumber = rowNum) And _
             MyBase.DataGridTableStyle.DataGrid.CurrentCell.ColumnNumber = 4 + (GameType - 1) * 3 Then
-            foreBrush = New SolidBrush(Color.White) ' The color of the highlit text
-            backBrush = New SolidBrush(Color.FromArgb(0, 78, 152)) ' The color of highlit cell
+            foreBrush = Brushes.White ' The color of the highlit text
+            backBrush = highlitBack ' The color of highlit cell
         End If
         MyBase.Paint(g, bounds, source, rowNum, backBrush, foreBrush, alignToRight)
     End Sub

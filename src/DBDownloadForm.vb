@@ -167,6 +167,7 @@ Partial Public Class DBDownloadForm
             iHand = InternetOpenUrl(Handle1, NCBIftpurl, "", 0, INTERNET_FLAG_RELOAD Or INTERNET_FLAG_NO_CACHE_WRITE Or INTERNET_FLAG_KEEP_CONNECTION, 0)
         End If
         If iHand = 0 Then
+            InternetCloseHandle(Handle1)
             MsgBox("FTP access failed.  Please try later.", 16, "BlastStation2")
             Me.Close()
             Exit Sub

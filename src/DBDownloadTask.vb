@@ -146,10 +146,12 @@ Public Class DBDownloadTask
             InternetCloseHandle(CInt(hInternetSession))
             setp.Close()
 
-        Catch e1 As System.Threading.ThreadAbortException
+        Catch e1 As Exception
+            ' A cancel (thread abort) ends the download here; any other failure is told below.
             InternetCloseHandle(CInt(handle))
             InternetCloseHandle(CInt(hInternetSession))
             setp.Close()
+            res1 = False
         End Try
 
         ' The last read of a whole download succeeds with no bytes; a failed open or read leaves

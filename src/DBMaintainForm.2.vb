@@ -54,11 +54,11 @@ Partial Public Class DBMaintainForm
         Dim res As System.Windows.Forms.DialogResult
         res = CType(MsgBox(delmsg, MsgBoxStyle.OKCancel, "BlastStation2"), System.Windows.Forms.DialogResult)
         If res = Windows.Forms.DialogResult.OK Then
-            ' ext includes the dot. Anything other than ".nsq" (the filter only offers .psq
-            ' besides) takes the protein set.
+            ' ext includes the dot. Anything other than ".nsq" in any case (the filter only offers
+            ' .psq besides) takes the protein set.
             Dim ext As String = filename.Substring(filename.LastIndexOf("."))
             Dim basename As String = filename.Substring(0, filename.LastIndexOf("."))
-            If ext = dnaext(dnaext.Length - 1) Then
+            If String.Equals(ext, dnaext(dnaext.Length - 1), StringComparison.OrdinalIgnoreCase) Then
                 For Each suffix As String In dnaext
                     ' File.Delete does not throw for a missing file, so absent companion files are
                     ' passed over.

@@ -20,12 +20,13 @@ Partial Public Class MainForm
 			"CSV File (*.csv)|*.csv"
 		SaveFileDialog1.DefaultExt = "csv"
 		SaveFileDialog1.FilterIndex = 1
+		Dim sw As System.IO.StreamWriter = Nothing
 		Try
 			If SaveFileDialog1.ShowDialog() _
 			 = DialogResult.OK Then
 				Dim filename As String = _
 							SaveFileDialog1.FileName
-				Dim sw As New System.IO.StreamWriter( _
+				sw = New System.IO.StreamWriter( _
 				filename)
 				Dim col As DataColumn
 				Dim row As DataRow
@@ -49,7 +50,7 @@ Partial Public Class MainForm
 				For Each row In alignTable.Rows
 					line = New System.Text.StringBuilder("")
 					line.Append("""")
-					line.Append(Qdesc)
+					line.Append(Replace(Qdesc, """", """"""))
 					line.Append("""")
 					line.Append(",")
 					For Each col In alignTable.Columns
@@ -61,7 +62,8 @@ Partial Public Class MainForm
 						Then
 							line.Append("""")
 						End If
-						line.Append(row(col))
+						' A quote in the data is doubled, as CSV reads it back.
+						line.Append(Replace(row(col).ToString(), """", """"""))
 						If col.ColumnName = "ID" Or _
 						col.ColumnName = "Accession" Or _
 						col.ColumnName = "Definition" _
@@ -76,6 +78,7 @@ Partial Public Class MainForm
 				sw.Close()
 			End If
 		Catch ex As Exception
+			If Not sw Is Nothing Then sw.Close()
 			MsgBox("Failed to export file" & vbCrLf & ex.Message, _
 				MsgBoxStyle.OKOnly + MsgBoxStyle.Critical, _
 				program_name)
@@ -91,12 +94,13 @@ Partial Public Class MainForm
 			"CSV File (*.csv)|*.csv"
 		SaveFileDialog1.DefaultExt = "csv"
 		SaveFileDialog1.FilterIndex = 1
+		Dim sw As System.IO.StreamWriter = Nothing
 		Try
 			If SaveFileDialog1.ShowDialog() _
 			 = DialogResult.OK Then
 				Dim filename As String = _
 							SaveFileDialog1.FileName
-				Dim sw As New System.IO.StreamWriter( _
+				sw = New System.IO.StreamWriter( _
 				filename)
 				Dim col As DataColumn
 				Dim row As DataRow
@@ -124,7 +128,7 @@ Partial Public Class MainForm
 					For Each row In alignTable.Rows
 						line = New System.Text.StringBuilder("")
 						line.Append("""")
-						line.Append(Qdesc)
+						line.Append(Replace(Qdesc, """", """"""))
 						line.Append("""")
 						line.Append(",")
 						For Each col In alignTable.Columns
@@ -136,7 +140,7 @@ Partial Public Class MainForm
 							Then
 								line.Append("""")
 							End If
-							line.Append(row(col))
+							line.Append(Replace(row(col).ToString(), """", """"""))
 							If col.ColumnName = "ID" Or _
 							col.ColumnName = "Accession" Or _
 							col.ColumnName = "Definition" _
@@ -153,6 +157,7 @@ Partial Public Class MainForm
 				SetupResults(0)
 			End If
 		Catch ex As Exception
+			If Not sw Is Nothing Then sw.Close()
 			MsgBox("Failed to export file" & vbCrLf & ex.Message, _
 				MsgBoxStyle.OKOnly + MsgBoxStyle.Critical, _
 				program_name)
@@ -222,7 +227,7 @@ Partial Public Class MainForm
 	Handles ContextDelete.Click
 		If ActiveControl.Name = "tbxSeq" Then
 			Dim tbx As RichTextBox = ActiveControl
-			tbx.Clear()
+			tbx.SelectedText = ""
 		End If
 	End Sub
 

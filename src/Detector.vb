@@ -73,6 +73,7 @@ Public Class Detector
             res = RspStreamReader.ReadToEnd()
             RspStreamReader.Close()
         Catch ex As WebException
+            If ex.Response IsNot Nothing Then ex.Response.Close()
             ok = False
         End Try
 
@@ -166,6 +167,8 @@ LP:
             result = rsp_streamReader.ReadToEnd()
             rsp_streamReader.Close()
         Catch ex As WebException
+            ' An HTTP error's reply holds a connection until it is closed.
+            If ex.Response IsNot Nothing Then ex.Response.Close()
             Thread.Sleep(ErrWaitTime)
         End Try
 
@@ -195,6 +198,7 @@ LP:
             Dim response As String = rsp_streamReader.ReadToEnd()
             rsp_streamReader.Close()
         Catch ex As WebException
+            If ex.Response IsNot Nothing Then ex.Response.Close()
         End Try
     End Sub
 

@@ -7,8 +7,9 @@ Public Class DownloadTask
     ''' </summary>
     Sub download()
         Try
-            Dim wc As New System.Net.WebClient()
-            wc.DownloadFile(url, fn)
+            Using wc As New System.Net.WebClient()
+                wc.DownloadFile(url, fn)
+            End Using
         Catch ex As Exception
             MsgBox("Download Failed", MsgBoxStyle.Critical)
         End Try

@@ -189,10 +189,10 @@ Public Class FormatdbForm
     ''' Copies line by line; on failure it only shows a message, so formatdb still runs.
     ''' </summary>
     Private Sub CopyFasta(ByVal src As String, ByVal dest As String)
+        Dim objReader As StreamReader = Nothing
+        Dim objWriter As StreamWriter = Nothing
         Try
-            Dim objReader As StreamReader
             objReader = New StreamReader(src)
-            Dim objWriter As StreamWriter
             objWriter = New StreamWriter(dest)
             Dim Str As String
             Do While objReader.Peek() >= 0
@@ -202,6 +202,8 @@ Public Class FormatdbForm
             objReader.Close()
             objWriter.Close()
         Catch ex As Exception
+            If Not objReader Is Nothing Then objReader.Close()
+            If Not objWriter Is Nothing Then objWriter.Close()
             MsgBox("Failed to save FASTA file" + vbCrLf + ex.Message, _
                     MsgBoxStyle.OKOnly + MsgBoxStyle.Critical, _
                     "BlastStation2")

@@ -462,7 +462,13 @@ Public Class MainForm
             .RestoreDirectory = True
             If .ShowDialog() = DialogResult.OK Then
                 strFilename = .FileName
-                Dim fsReader As New StreamReader(strFilename)
+                Dim fsReader As StreamReader
+                Try
+                    fsReader = New StreamReader(strFilename)
+                Catch ex As Exception
+                    MsgBox("Failed to read FASTA file" & vbCrLf & ex.Message, , program_name)
+                    Exit Sub
+                End Try
                 Dim strMsg As String = fsReader.ReadToEnd
                 tbxSeq.Text = strMsg
                 fsReader.Close()
@@ -863,8 +869,9 @@ Public Class MainForm
 
     Private Function Openbsj() As Boolean
         Openbsj = False
+        Dim fsReader As StreamReader = Nothing
         Try
-            Dim fsReader As New StreamReader(strFilename)
+            fsReader = New StreamReader(strFilename)
             Dim strMsg As String = fsReader.ReadLine
             ' The body runs at least once, so on an empty file SetParam receives Nothing.
             Do
@@ -876,6 +883,7 @@ Public Class MainForm
                 Openbsj = True
             End If
         Catch ex As Exception
+            If Not fsReader Is Nothing Then fsReader.Close()
             MsgBox("Failed to read BSJ file" & vbCrLf & ex.Message, , program_name)
         End Try
     End Function
@@ -1257,7 +1265,13 @@ Public Class MainForm
         If ext = bspext Or ext = bsjext Then
             OpenIt(files(0))
         Else
-            Dim fsReader As New StreamReader(files(0))
+            Dim fsReader As StreamReader
+            Try
+                fsReader = New StreamReader(files(0))
+            Catch ex As Exception
+                MsgBox("Failed to read FASTA file" & vbCrLf & ex.Message, , program_name)
+                Exit Sub
+            End Try
             tbxSeq.Text = fsReader.ReadToEnd
             fsReader.Close()
             ValidateFasta()

@@ -589,6 +589,7 @@ Partial Public Class MainForm
     Private Sub mnuHelpAbout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHelpAbout.Click
         Dim aboutDialog As New AboutForm
         aboutDialog.ShowDialog(Me)
+        aboutDialog.Dispose()
     End Sub
 
     Private Sub mnuHelpContents_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHelpContents.Click

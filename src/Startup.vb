@@ -81,8 +81,12 @@ Module Startup
 
         '------------------------kill splashform -----------------------------
         If splashpid > 0 Then
-            Dim proc As Process = Process.GetProcessById(splashpid)
-            proc.CloseMainWindow()
+            Try
+                Dim proc As Process = Process.GetProcessById(splashpid)
+                proc.CloseMainWindow()
+            Catch ex As ArgumentException
+                ' The splash has already gone.
+            End Try
         Else
             nosplash = True
         End If

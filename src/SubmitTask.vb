@@ -111,6 +111,7 @@ Public Class SubmitTask
 
             Catch ex As System.Net.WebException When Not Aborting()
                 ' Only WebException is caught here; the job's FASTA file stays and the run stops.
+                If Not ex.Response Is Nothing Then ex.Response.Close()
                 RaiseEvent RaiseErr(1, ret)
                 Threading.Thread.Sleep(ThreadSleepTime)
                 Exit Sub
@@ -421,6 +422,8 @@ keeptry:
             data = reader.ReadToEnd()
             reader.Close()
         Catch ex As System.Net.WebException When Not Aborting()
+            ' An HTTP error's reply holds a connection until it is closed.
+            If Not ex.Response Is Nothing Then ex.Response.Close()
             RaiseEvent RaiseErr(1, 0)
             Threading.Thread.Sleep(ThreadSleepTime)
         Catch ex As Exception
@@ -452,6 +455,7 @@ keeptry:
             ' close the reader
             reader.Close()
         Catch ex As System.Net.WebException When Not Aborting()
+            If Not ex.Response Is Nothing Then ex.Response.Close()
         Catch ex As Exception
             If Not Aborting() Then Throw
             Release(request, response)
