@@ -281,6 +281,8 @@ Public Class SearchTests
                     If Not kept Then target.GetStream().Write(buffer, 0, n)
                 Loop
             Catch ex As IO.IOException
+            Catch ex As ObjectDisposedException
+                ' The other direction has closed both connections.
             End Try
             source.Close()
             target.Close()
