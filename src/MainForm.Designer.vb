@@ -655,7 +655,7 @@ Partial Class MainForm
         '
         Me.PictureBox1.Location = New System.Drawing.Point(0, 0)
         Me.PictureBox1.Name = "PictureBox1"
-        Me.PictureBox1.Size = New System.Drawing.Size(default_scores, 54)
+        Me.PictureBox1.Size = New System.Drawing.Size(100, 54)
         Me.PictureBox1.TabIndex = 0
         Me.PictureBox1.TabStop = False
         '
@@ -787,7 +787,7 @@ Partial Class MainForm
         Me.GroupBox1.Location = New System.Drawing.Point(8, 9)
         Me.GroupBox1.Name = "GroupBox1"
         Me.GroupBox1.Size = New System.Drawing.Size(408, 251)
-        Me.GroupBox1.TabIndex = headerspace
+        Me.GroupBox1.TabIndex = 30
         Me.GroupBox1.TabStop = False
         Me.GroupBox1.Text = "Parameters"
         '
@@ -843,7 +843,7 @@ Partial Class MainForm
         Me.pnlGraph.Controls.Add(Me.tbxWheel)
         Me.pnlGraph.Controls.Add(Me.PictureBox1)
         Me.pnlGraph.Dock = System.Windows.Forms.DockStyle.Top
-        Me.pnlGraph.Location = New System.Drawing.Point(0, default_scores)
+        Me.pnlGraph.Location = New System.Drawing.Point(0, 100)
         Me.pnlGraph.Name = "pnlGraph"
         Me.pnlGraph.Size = New System.Drawing.Size(584, 271)
         Me.pnlGraph.TabIndex = 7

@@ -819,7 +819,7 @@ Public Class MainForm
             _expect = itemvalue
         ElseIf itemkey = bsj_keys(10) Then
             _wordsize = itemvalue
-        ElseIf itemkey = bsj_keys(default_wordsize_dna) Then
+        ElseIf itemkey = bsj_keys(11) Then
             _matrix = itemvalue
         ElseIf itemkey = bsj_keys(12) Then
             _gapcosts = itemvalue
@@ -836,7 +836,7 @@ Public Class MainForm
                 radEBIWU.Checked = True
                 cbDbname_NCBI.SelectedItem = LocalDB
             End If
-        ElseIf itemkey = bsj_keys(colorbarwidth) Then
+        ElseIf itemkey = bsj_keys(15) Then
             If itemvalue = statusCompleted Then
                 '2007.11.20 For publishing
                 TabControl1.TabPages.Add(tpResults)
@@ -858,7 +858,7 @@ Public Class MainForm
             _Sensitibity_EBI = itemvalue
         ElseIf itemkey = bsjEBI_keys(10) Then
             _Stats_EBI = itemvalue
-        ElseIf itemkey = bsjEBI_keys(default_wordsize_dna) Then
+        ElseIf itemkey = bsjEBI_keys(11) Then
             _Topcombo_EBI = itemvalue
         ElseIf itemkey = bsjEBI_keys(12) Then
             _Scores_EBI = itemvalue
