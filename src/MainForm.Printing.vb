@@ -19,7 +19,6 @@ Partial Public Class MainForm
         Dim font As Font
         Dim i As Integer
         Dim j As Integer
-        Dim n As Integer
         Dim k As Integer
         Dim align_str As String
         Dim hSize As SizeF
@@ -41,7 +40,6 @@ Partial Public Class MainForm
         Dim x_colhandleval As Integer = CType(iPageNum + marginleft / 2 - 50, Integer)
 
         Dim graphdata As Integer
-        Dim Hlen As Integer
         Dim nH As Integer
 
         Dim align_count As Integer
@@ -49,8 +47,6 @@ Partial Public Class MainForm
 
         Dim numHsper_Hid(HitId.Length - 1) As Integer
         Dim temp_hid As Integer
-        Dim temp_from As Integer
-        Dim temp_to As Integer
 
         For i = 0 To HitId.Length - 1
             numHsper_Hid(i) = 0
@@ -265,12 +261,8 @@ Partial Public Class MainForm
         Dim font As Font
         Dim font_height As Integer
         Dim align_count As Integer
-        Dim strSize As SizeF
         Dim arrColWidth() As Integer
         Dim pageRangeArray() As pageRange
-        Dim strWidth As Integer
-        Dim StrOut As String
-        Dim temp_hid As Integer
 
         Dim marginbottom As Integer = e.MarginBounds.Height
         'height of printable area

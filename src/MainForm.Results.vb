@@ -4,8 +4,6 @@ Imports System.Drawing.Printing
 Imports System.Drawing.Imaging
 Imports System.Web
 Imports Microsoft.Win32
-Imports WinformsExt
-Imports RichTextBoxPrintCtrl
 
 #End Region
 

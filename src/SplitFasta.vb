@@ -23,8 +23,8 @@ Public Class SplitFasta
         Dim intArray() As Integer
         Dim fcount As Integer
         Dim fastaArray() As String
-        Dim membercount, wr As Object
-        Dim line, wl As String
+        Dim membercount As Object
+        Dim line As String
         Dim doneflag As Boolean
         Dim fastastr As StringBuilder
 

@@ -161,7 +161,6 @@ Public Class SubmitEBITask
     Private Function GetResults(ByVal dataNum As Integer, ByVal RID As String) As Boolean
         Dim myEBIWUBlast As New EBIWUBlast.WSWUBlastService
         Dim myRID As String
-        Dim success As Boolean
 
 
         Dim myParams As New EBIWUBlast.inputParams

@@ -47,12 +47,9 @@ Public Class SubmitTask
     Public Sub SubmitJob()
         Dim i, j, n, ret As Integer
         Dim m As Boolean
-        Dim xmlstring As String
-        Dim jobstring As String
         Dim j_rid As String
         Dim j_jid As String
         Dim postdata As String
-        Dim JobInfo As String
         Dim rid, rtoe As String
         i = 0
         j = 0
@@ -266,10 +263,7 @@ Public Class SubmitTask
     ''' lost search, UNKNOWN, leaves LOST as its output).
     ''' </summary>
     Private Function GetResults(ByVal dataNum As Integer, ByVal RID As String) As Boolean
-        Dim htmlstring As String
-        Dim Probed As Boolean
         Dim outf As String
-        Dim outx() As StringBuilder
         Dim sw As StreamWriter
         Dim ml As Match
 
@@ -500,7 +494,7 @@ keeptry:
     ''' </summary>
     Public Function GetInfoVal(ByVal line As String, ByVal pat As String) As Object
         Dim xpat As String = pat + "="
-        Dim ss, xline As String
+        Dim ss As String
         ss = LTrim(RTrim(line))
         ss = Regex.Replace(ss, "\s", "")
         ss = Regex.Replace(ss, xpat, "")
