@@ -138,7 +138,7 @@ Partial Public Class DBDownloadForm
         ' The helper is checked for before any network access, and the form closes if it is
         ' missing.
         If Not File.Exists(minitar) Then
-            MsgBox(minitar & " is not found." & vbCrLf & "Start Installer again to fix this problem.", 16, "BlastStation2")
+            MsgBox(minitar & " is not found." & vbCrLf & "Start Installer again to fix this problem.", MsgBoxStyle.Critical, "BlastStation2")
             Me.Close()
             Exit Sub
         End If
@@ -168,7 +168,7 @@ Partial Public Class DBDownloadForm
         End If
         If iHand = 0 Then
             InternetCloseHandle(Handle1)
-            MsgBox("FTP access failed.  Please try later.", 16, "BlastStation2")
+            MsgBox("FTP access failed.  Please try later.", MsgBoxStyle.Critical, "BlastStation2")
             Me.Close()
             Exit Sub
         End If
@@ -242,7 +242,7 @@ Partial Public Class DBDownloadForm
                     Loop
                 Next
             Else
-                MsgBox("This Proxy Server is not Supported.  Please download, extract and put DB files in " & Startup.BSForm.DB_directory & " by hand.", 16, "BlastStation2")
+                MsgBox("This Proxy Server is not Supported.  Please download, extract and put DB files in " & Startup.BSForm.DB_directory & " by hand.", MsgBoxStyle.Critical, "BlastStation2")
             End If
         Else
 

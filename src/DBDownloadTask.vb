@@ -121,9 +121,9 @@ Public Class DBDownloadTask
 
             ' "" stands for no string: Mono cannot hand a null string to a Declare's ByVal String.
             If FtpProxyEnabled Then
-                hInternetSession = InternetOpen("BS2 Ftp", 0, "", "", 0)
+                hInternetSession = InternetOpen("BS2 Ftp", INTERNET_OPEN_TYPE_PRECONFIG, "", "", 0)
             Else
-                hInternetSession = InternetOpen("BS2 Ftp", 1, "", "", 0)
+                hInternetSession = InternetOpen("BS2 Ftp", INTERNET_OPEN_TYPE_DIRECT, "", "", 0)
             End If
 
             handle = InternetOpenUrl(CInt(hInternetSession), url, "", 0, _

@@ -657,10 +657,8 @@ Public Class MainForm
             sbError.Text = ""
             sbMsg.Text = ""
             jobCompleted = False
-            ' Toolbar buttons are addressed by position, so reordering the toolbar changes which
-            ' buttons these lines disable.
-            ToolBar1.Buttons.Item(3).Enabled = False    'Removed from jobby   
-            ToolBar1.Buttons.Item(5).Enabled = False    'VF 
+            tbbPrint.Enabled = False
+            tbbView.Enabled = False
             mnuJobView.Enabled = False
             ' Removing a tab that is not shown does nothing, so this is safe for a job without
             ' results.
@@ -935,7 +933,7 @@ Public Class MainForm
                 ' A job saved under a new name starts with no results, whether or not the save
                 ' succeeded.
                 jobCompleted = False
-                ToolBar1.Buttons.Item(5).Enabled = False    'VF
+                tbbView.Enabled = False
                 mnuJobView.Enabled = False
                 TabControl1.TabPages.Remove(tpResults)
                 Call ClearResults()
@@ -1015,7 +1013,7 @@ Public Class MainForm
         mnuJobSubmit.Enabled = ok
         mnuFileSave.Enabled = ok
         mnuFileSaveAs.Enabled = ok
-        ToolBar1.Buttons.Item(2).Enabled = ok
+        tbbSave.Enabled = ok
 
         If tell And FastaType = FastaTypeEnum.mixed Then
             MsgBox(errFastamixed, MsgBoxStyle.Exclamation, program_name)
@@ -1168,7 +1166,7 @@ Public Class MainForm
             UpdateRecentJob(strFilename)
             mnuFileSave.Enabled = True
             mnuFileSaveAs.Enabled = True
-            ToolBar1.Buttons.Item(2).Enabled = True
+            tbbSave.Enabled = True
             Dim jobdir As String = bsjdirDirectory & jobname & "\"
             If jobCompleted Then
                 ShowResults()

@@ -31,13 +31,12 @@ Partial Public Class MainForm
         'width of printable area
         Dim marginleft As Integer = e.MarginBounds.Left
         Dim margintop As Integer = e.MarginBounds.Top
-        Dim iPageNum As Integer = marginright
 
-        Dim white_QHeight As Integer = CType(Int((marginbottom - QHeight - QHeight) / 20), Integer)
+        Dim white_QHeight As Integer = CType(Int((marginbottom - QHeight - QHeight) / printlinespace), Integer)
         'total handle (query target) number
 
         'Calculate left starting location for drawing the colorbar values.
-        Dim x_colhandleval As Integer = CType(iPageNum + marginleft / 2 - 50, Integer)
+        Dim x_colhandleval As Integer = CType(marginright + marginleft / 2 - printrightmargin, Integer)
 
         Dim graphdata As Integer
         Dim nH As Integer
@@ -104,18 +103,18 @@ Partial Public Class MainForm
         colorbarstrSize = e.Graphics.MeasureString(colorbarStr, textfont)
 
         'Draw colorbar 
-        e.Graphics.DrawString(colorbarStr, textfont, Brushes.Black, CType(ColRegion_start - (barColor.Length * colorbarwidth) / 2 - colorbarstrSize.Width / 2 + 15, Single), margintop)
+        e.Graphics.DrawString(colorbarStr, textfont, Brushes.Black, CType(ColRegion_start - (barColor.Length * colorbarwidth) / 2 - colorbarstrSize.Width / 2 + colorbarwidth, Single), margintop)
 
         For i = 0 To barColor.Length - 1
-            e.Graphics.FillRectangle(barColor(i), CType(ColRegion_start - (barColor.Length * colorbarwidth) + colorbarwidth * (i + 1), Single), colorbarstrSize.Height + margintop, 15, 15)
-            e.Graphics.DrawString(Convert.ToString(20 + i * 10), textfont, Brushes.Black, CType(ColRegion_start - barColor.Length * colorbarwidth + colorbarwidth * (i + 1), Single), CType(15 + colorbarstrSize.Height + margintop, Single))
+            e.Graphics.FillRectangle(barColor(i), CType(ColRegion_start - (barColor.Length * colorbarwidth) + colorbarwidth * (i + 1), Single), colorbarstrSize.Height + margintop, colorbarwidth, colorbarwidth)
+            e.Graphics.DrawString(Convert.ToString(20 + i * 10), textfont, Brushes.Black, CType(ColRegion_start - barColor.Length * colorbarwidth + colorbarwidth * (i + 1), Single), CType(colorbarwidth + colorbarstrSize.Height + margintop, Single))
         Next
         textfont.Dispose()
 
         'Set scale
-        scale_extents = CType((marginright - IDwidth - 50) / Qlen, Single)
+        scale_extents = CType((marginright - IDwidth - printrightmargin) / Qlen, Single)
         'scale line
-        e.Graphics.FillRectangle(Brushes.Black, marginleft + IDwidth, QHeight - nH + margintop, scale_extents * Qlen, 6)
+        e.Graphics.FillRectangle(Brushes.Black, marginleft + IDwidth, QHeight - nH + margintop, scale_extents * Qlen, linewidth)
         'scale range
         font = New Font("Arial", 6)
         Dim strSize As SizeF
@@ -123,7 +122,7 @@ Partial Public Class MainForm
         strSize = e.Graphics.MeasureString("1", font)
         e.Graphics.DrawString("1", font, Brushes.Black, CType(marginleft + IDwidth - strSize.Width / 2, Single), CType(QHeight - nH - strSize.Height + margintop, Single))
         strSize = e.Graphics.MeasureString(CStr(Qlen), font)
-        e.Graphics.DrawString(CStr(Qlen), font, Brushes.Black, CType(marginleft + (scale_extents * Qlen) + 150 - strSize.Width / 2, Single), CType(QHeight - nH - strSize.Height + margintop, Single))
+        e.Graphics.DrawString(CStr(Qlen), font, Brushes.Black, CType(marginleft + (scale_extents * Qlen) + IDwidth - strSize.Width / 2, Single), CType(QHeight - nH - strSize.Height + margintop, Single))
 
         'If user asks for a range of pages.
         If e.PageSettings.PrinterSettings.PrintRange = PrintRange.SomePages Then
@@ -151,9 +150,9 @@ Partial Public Class MainForm
             align_str = align_str.Substring(align_str.IndexOf("|") + 1)
             align_str = PrintTrimStr(align_str, textfont, IDwidth, e)
             
-            e.Graphics.DrawLine(Pens.Black, marginleft + 0, 20 * align_count + margintop + QHeight, marginleft + marginright - 50, 20 * align_count + margintop + QHeight)
+            e.Graphics.DrawLine(Pens.Black, marginleft + 0, printlinespace * align_count + margintop + QHeight, marginleft + marginright - printrightmargin, printlinespace * align_count + margintop + QHeight)
          
-            e.Graphics.DrawString(align_str, textfont, Brushes.Black, CType(marginleft + 0, Single), CType(20 * align_count + margintop + QHeight, Single))
+            e.Graphics.DrawString(align_str, textfont, Brushes.Black, CType(marginleft + 0, Single), CType(printlinespace * align_count + margintop + QHeight, Single))
             
             While hsp(i).hitnum = k + 1 'cont. HSP
                 graphdata = hsp(i).hitnum
@@ -176,19 +175,19 @@ Partial Public Class MainForm
                 End If
 
                 hSize = e.Graphics.MeasureString(CType(from_temp, String), font)
-                e.Graphics.DrawString(CType(from_temp, String), font, Brushes.Black, CType(marginleft + scale_extents * from_temp + 150 - hSize.Width, Single), CType(align_count * 20 - 2 + margintop + nH - hSize.Height / 2 + 60, Single))
+                e.Graphics.DrawString(CType(from_temp, String), font, Brushes.Black, CType(marginleft + scale_extents * from_temp + IDwidth - hSize.Width, Single), CType(align_count * printlinespace - 2 + margintop + nH - hSize.Height / 2 + QHeight, Single))
 
                 hSize = e.Graphics.MeasureString(CType(to_temp, String), font)
-                e.Graphics.DrawString(CType(to_temp, String), font, Brushes.Black, CType(marginleft + scale_extents * to_temp + 150, Single), CType(align_count * 20 - 2 + margintop + nH - hSize.Height / 2 + 60, Single))
+                e.Graphics.DrawString(CType(to_temp, String), font, Brushes.Black, CType(marginleft + scale_extents * to_temp + IDwidth, Single), CType(align_count * printlinespace - 2 + margintop + nH - hSize.Height / 2 + QHeight, Single))
 
                 hSize = e.Graphics.MeasureString(CType(hit_from_temp, String), font)
-                e.Graphics.DrawString(CType(hit_from_temp, String), font, Brushes.Black, CType(marginleft + scale_extents * from_temp + 150 - hSize.Width, Single), CType(align_count * 20 - 1 - 4 + margintop + nH + hSize.Height / 2 + 60, Single))
+                e.Graphics.DrawString(CType(hit_from_temp, String), font, Brushes.Black, CType(marginleft + scale_extents * from_temp + IDwidth - hSize.Width, Single), CType(align_count * printlinespace - 1 - 4 + margintop + nH + hSize.Height / 2 + QHeight, Single))
 
                 hSize = e.Graphics.MeasureString(CType(hit_to_temp, String), font)
-                e.Graphics.DrawString(CType(hit_to_temp, String), font, Brushes.Black, CType(marginleft + scale_extents * to_temp + 150, Single), CType(align_count * 20 - 1 - 4 + margintop + nH + hSize.Height / 2 + 60, Single))
+                e.Graphics.DrawString(CType(hit_to_temp, String), font, Brushes.Black, CType(marginleft + scale_extents * to_temp + IDwidth, Single), CType(align_count * printlinespace - 1 - 4 + margintop + nH + hSize.Height / 2 + QHeight, Single))
                
                 barBrush = GetbarColor(hsp(i).identity)
-                e.Graphics.FillRectangle(barBrush, marginleft + scale_extents * from_temp + 150, align_count * 20 + margintop + nH + QHeight, CType(scale_extents * (to_temp - from_temp), Single), 4)
+                e.Graphics.FillRectangle(barBrush, marginleft + scale_extents * from_temp + IDwidth, align_count * printlinespace + margintop + nH + QHeight, CType(scale_extents * (to_temp - from_temp), Single), printlinewidth)
                
                 i += 1
                 align_count += 1
@@ -196,7 +195,7 @@ Partial Public Class MainForm
             End While
            
         Next
-        e.Graphics.DrawLine(Pens.Black, marginleft + 0, 20 * align_count + margintop + QHeight, marginleft + marginright - 50, 20 * align_count + margintop + QHeight)
+        e.Graphics.DrawLine(Pens.Black, marginleft + 0, printlinespace * align_count + margintop + QHeight, marginleft + marginright - printrightmargin, printlinespace * align_count + margintop + QHeight)
 
         textfont.Dispose()
         font.Dispose()
@@ -430,7 +429,7 @@ Partial Public Class MainForm
         Dim Rowpglist() As String
 
         'total handle (query target) number
-        font_height = CType(Int((marginbottom - QHeight - QHeight) / 20), Integer)
+        font_height = CType(Int((marginbottom - QHeight - QHeight) / printlinespace), Integer)
         'Need to know # graph pages to calculate total pages.
         'Used in PrintHeader sub.
         Dim numHsper_Hid(HitId.Length - 1) As Integer

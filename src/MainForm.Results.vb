@@ -31,8 +31,8 @@ Partial Public Class MainForm
         For Each item As MenuItem In New MenuItem() {mnuFileExport, mnuFilePagesetup, mnuFilePreview, mnuFilePrint, mnuJobView}
             item.Enabled = True
         Next
-        ToolBar1.Buttons.Item(3).Enabled = True
-        ToolBar1.Buttons.Item(5).Enabled = True
+        tbbPrint.Enabled = True
+        tbbView.Enabled = True
     End Sub
 
     ''' <summary>How many query results the job holds (XML\&lt;n&gt;.xml).</summary>

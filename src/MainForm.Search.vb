@@ -121,29 +121,29 @@ Partial Public Class MainForm
     "database", "EBImatrix", "EBIstrand", "EBIexpect", "EBIfilter", "EBIviewfilter", "EBIsensitibity", "EBIstats", "EBItopcombo", "EBIscore", "EBIalign", "machine", "status"}
 
     ' parameters for simple search
-    Dim _maxQueue As Integer = 3
-    Dim _subfrom As Int32 = 0
-    Dim _subto As Int32 = 0
+    Dim _maxQueue As Integer = default_MaxQueue
+    Dim _subfrom As Int32 = default_subfrom
+    Dim _subto As Int32 = default_subto
     Dim _limit As String = default_limit
     Dim _expect As Double = default_expect
     Dim _wordsize As Int32 = default_wordsize_dna
     Dim _matrix As String = default_matrix
     Dim _gapcosts As String = ""
-    Dim _filter As Int32 = 1
-    Dim _addoption As String = ""
+    Dim _filter As Int32 = default_filter
+    Dim _addoption As String = default_option
     Dim _localmachine As Boolean = False
 
     ' parameters for EBI search
     Dim _Matrix_EBI As String = default_DNAMatrix
     Dim _Strand_EBI As String = default_DNAStrand
     Dim _Filter_EBI As String = default_DNAFilter
-    Dim _Exp_EBI As Integer = 10
+    Dim _Exp_EBI As Integer = default_expthr
     Dim _Viewfilter_EBI As String = default_viewfilter
     Dim _Sensitibity_EBI As String = default_sensitibity
     Dim _Stats_EBI As String = default_stats
-    Dim _Topcombo_EBI As Int32 = 1
+    Dim _Topcombo_EBI As Int32 = default_topcombo
     Dim _Scores_EBI As Int32 = default_scores
-    Dim _Align_EBI As Int32 = 50
+    Dim _Align_EBI As Int32 = default_align
 
     ' print-out
     Public docToPrint As New PrintDocument
@@ -375,9 +375,7 @@ Partial Public Class MainForm
         mnuToolbarOpenFile.Shortcut = Shortcut.CtrlO
         Opencontext.MenuItems.Add(mnuToolbarOpenJob)
         Opencontext.MenuItems.Add(mnuToolbarOpenFile)
-        ' Buttons(1) is the second toolbar button. Reordering toolbar buttons moves this dropdown
-        ' with the index, not with the button.
-        Me.ToolBar1.Buttons(1).DropDownMenu = Opencontext
+        tbbOpen.DropDownMenu = Opencontext
 
         ' instantiate job execution classes
         ' BLASTWeb
@@ -666,7 +664,7 @@ Partial Public Class MainForm
             SaveJobFiles()
             sbMsg.Text = sbmCompleted
             mnuJobView.Enabled = True
-            ToolBar1.Buttons.Item(5).Enabled = True
+            tbbView.Enabled = True
             If MsgBox(done_text, MsgBoxStyle.YesNo Or MsgBoxStyle.Question, program_name) = MsgBoxResult.Yes Then
                 ShowResults()
             End If
