@@ -26,8 +26,8 @@ Public Class AboutForm
         Dim AssemblyVersionString As String = System.Convert.ToString(AssemblyVersion)
         ' Keeps only major and minor, so "2.5.1234.0" shows as "2.5". With no match, both groups
         ' are empty and the text becomes ".".
-        Dim tmp As New Regex("(?<major>\d+)\.(?<minor>\d+)\.\d+\.\d+")
-        Dim m As Match = tmp.Match(AssemblyVersionString)
+        Dim versionRegex As New Regex("(?<major>\d+)\.(?<minor>\d+)\.\d+\.\d+")
+        Dim m As Match = versionRegex.Match(AssemblyVersionString)
         AssemblyVersionString = (m.Groups("major")).Value + "." + (m.Groups("minor")).Value
         AssemblyProduct = _
         CType(System.Attribute.GetCustomAttribute(System.Reflection.Assembly.GetExecutingAssembly, _
@@ -71,9 +71,9 @@ CType(System.Attribute.GetCustomAttribute(System.Reflection.Assembly.GetExecutin
             ' The decoded result must hold at least three "/"-separated parts, or the indexing
             ' below throws.
             Dim decodedKey As String = licenseKeyDecode.Decode(False, EncodedKey, CodeEmail)
-            Dim Dark() As String = Split(decodedKey, "/")
+            Dim dateParts() As String = Split(decodedKey, "/")
             ' Moves the first part to the end, so "a/b/c" becomes "b/c/a".
-            decodedKey = Dark(1) + "/" + Dark(2) + "/" + Dark(0)
+            decodedKey = dateParts(1) + "/" + dateParts(2) + "/" + dateParts(0)
             lblValidDate.Text = decodedKey
         End If
     End Sub

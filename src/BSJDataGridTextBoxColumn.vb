@@ -9,13 +9,13 @@ Public Class BSJDataGridTextBoxColumn
     ' Made once: the cell is painted at every repaint.
     Private Shared ReadOnly highlitBack As Brush = New SolidBrush(Color.FromArgb(0, 78, 152))
     Protected Overloads Overrides Sub Paint(ByVal g As Graphics, ByVal bounds As Rectangle, ByVal source As CurrencyManager, ByVal rowNum As Integer, ByVal backBrush As Brush, ByVal foreBrush As Brush, ByVal alignToRight As Boolean)
-        ' The game type is the text after the first "-" in the mapping name, so "Score-2"
+        ' The group is the text after the first "-" in the mapping name, so "Score-2"
         ' gives 2. With no "-", the whole name is converted, and non-numeric text throws.
-        Dim GameType As Integer = CType(MyBase.MappingName.Substring(MyBase.MappingName.IndexOf("-") + 1), Integer)
-        ' Each game type has a column three apart, starting at 4, so game type 2 highlights
+        Dim group As Integer = CType(MyBase.MappingName.Substring(MyBase.MappingName.IndexOf("-") + 1), Integer)
+        ' Each group has a column three apart, starting at 4, so group 2 highlights
         ' column 7, and only in the current row.
         If CBool(MyBase.DataGridTableStyle.DataGrid.CurrentCell.RowNumber = rowNum) And _
-            MyBase.DataGridTableStyle.DataGrid.CurrentCell.ColumnNumber = 4 + (GameType - 1) * 3 Then
+            MyBase.DataGridTableStyle.DataGrid.CurrentCell.ColumnNumber = 4 + (group - 1) * 3 Then
             foreBrush = Brushes.White ' The color of the highlit text
             backBrush = highlitBack ' The color of highlit cell
         End If

@@ -153,21 +153,21 @@ Partial Public Class DBDownloadForm
         ProgressBar1.Maximum = 100
         ProgressBar1.Value = 0
 
-        Dim Handle1 As Long
+        Dim hInternetSession As Long
         ' "" stands for no string: Mono cannot hand a null string to a Declare's ByVal String.
-        Handle1 = InternetOpen("BS2 Ftp", INTERNET_OPEN_TYPE_DIRECT, "", "", 0)
-        iHand = InternetOpenUrl(Handle1, NCBIftpurl, "", 0, INTERNET_FLAG_RELOAD Or INTERNET_FLAG_NO_CACHE_WRITE Or INTERNET_FLAG_KEEP_CONNECTION, 0)
+        hInternetSession = InternetOpen("BS2 Ftp", INTERNET_OPEN_TYPE_DIRECT, "", "", 0)
+        iHand = InternetOpenUrl(hInternetSession, NCBIftpurl, "", 0, INTERNET_FLAG_RELOAD Or INTERNET_FLAG_NO_CACHE_WRITE Or INTERNET_FLAG_KEEP_CONNECTION, 0)
         ' A zero handle means the direct connection failed, so the listing is tried again through
         ' the system's preconfigured proxy. FtpProxyEnabled then picks the proxy parser in
         ' Extract_fileInfo.
         If iHand = 0 Then
-            InternetCloseHandle(Handle1)
+            InternetCloseHandle(hInternetSession)
             FtpProxyEnabled = True
-            Handle1 = InternetOpen("BS2 Ftp", INTERNET_OPEN_TYPE_PRECONFIG, "", "", 0)
-            iHand = InternetOpenUrl(Handle1, NCBIftpurl, "", 0, INTERNET_FLAG_RELOAD Or INTERNET_FLAG_NO_CACHE_WRITE Or INTERNET_FLAG_KEEP_CONNECTION, 0)
+            hInternetSession = InternetOpen("BS2 Ftp", INTERNET_OPEN_TYPE_PRECONFIG, "", "", 0)
+            iHand = InternetOpenUrl(hInternetSession, NCBIftpurl, "", 0, INTERNET_FLAG_RELOAD Or INTERNET_FLAG_NO_CACHE_WRITE Or INTERNET_FLAG_KEEP_CONNECTION, 0)
         End If
         If iHand = 0 Then
-            InternetCloseHandle(Handle1)
+            InternetCloseHandle(hInternetSession)
             MsgBox("FTP access failed.  Please try later.", MsgBoxStyle.Critical, "BlastStation2")
             Me.Close()
             Exit Sub
@@ -183,7 +183,7 @@ Partial Public Class DBDownloadForm
         Loop While lBytesRead <> 0
 
         InternetCloseHandle(iHand)  ' close handles
-        InternetCloseHandle(Handle1)
+        InternetCloseHandle(hInternetSession)
         Extract_fileInfo(sPage) 'extract fileinfo from the return string
         ' Resize ColumnHeadre width to fit the size
         For Each col As ColumnHeader In ListView1.Columns

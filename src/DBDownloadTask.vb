@@ -107,15 +107,15 @@ Public Class DBDownloadTask
         Dim hInternetSession As Long
         Dim handle As Long
         Dim i As Integer
-        Dim res0, res1 As Boolean
-        Dim k As String
-        Dim setp As System.IO.FileStream
+        Dim reading, readOk As Boolean
+        Dim command As String
+        Dim archive As System.IO.FileStream
 
         Dim bsread(2048) As Byte  ' buffer
 
         RaiseEvent UpdateStatus(0)
 
-        setp = New System.IO.FileStream(fn, FileMode.Create, FileAccess.Write)
+        archive = New System.IO.FileStream(fn, FileMode.Create, FileAccess.Write)
 
         Try
 
@@ -130,43 +130,43 @@ Public Class DBDownloadTask
                                 INTERNET_FLAG_RELOAD Or INTERNET_FLAG_NO_CACHE_WRITE Or INTERNET_FLAG_KEEP_CONNECTION, _
                                 0)
 
-            res0 = True
-            While res0
-                res1 = InternetReadFile(CInt(handle), _
+            reading = True
+            While reading
+                readOk = InternetReadFile(CInt(handle), _
                             bsread, _
                             2048, _
                             i) <> 0
-                setp.Write(bsread, 0, i)
+                archive.Write(bsread, 0, i)
                 If (i = 0) Then
-                    res0 = False
+                    reading = False
                 End If
             End While
 
             InternetCloseHandle(CInt(handle))
             InternetCloseHandle(CInt(hInternetSession))
-            setp.Close()
+            archive.Close()
 
         Catch e1 As Exception
             ' A cancel (thread abort) ends the download here; any other failure is told below.
             InternetCloseHandle(CInt(handle))
             InternetCloseHandle(CInt(hInternetSession))
-            setp.Close()
-            res1 = False
+            archive.Close()
+            readOk = False
         End Try
 
         ' The last read of a whole download succeeds with no bytes; a failed open or read leaves
         ' no archive to extract.
-        If Not res1 Then
+        If Not readOk Then
             File.Delete(fn)
             RaiseEvent UpdateStatus(3)
             Exit Sub
         End If
 
-        k = """" & Startup.BSForm.gotodbbat & """" & " & " & """" & minitar & """" & " -x --display-dialog=0 " & """" & """" & """" & fn & """" & """" & """"
+        command = """" & Startup.BSForm.gotodbbat & """" & " & " & """" & minitar & """" & " -x --display-dialog=0 " & """" & """" & """" & fn & """" & """" & """"
 
         RaiseEvent UpdateStatus(1)
 
-        Shell(k, AppWinStyle.Hide, True)
+        Shell(command, AppWinStyle.Hide, True)
 
         RaiseEvent UpdateStatus(2)
 

@@ -12,8 +12,7 @@ Imports System.Text.RegularExpressions
 Imports System.Windows.Forms
 Imports System.Threading
 
-Partial _
-Public Class MainForm
+Partial Public Class MainForm
     Inherits System.Windows.Forms.Form
 
 #Region " Declarations"

@@ -38,9 +38,9 @@ Partial Public Class MainForm
     Dim HitAcc(1) As String
     Dim HitLen(1) As String
 
-    Private WithEvents Task2 As SplitFasta
+    Private WithEvents SplitTask As SplitFasta
 
-    Private WithEvents Task3 As Detector
+    Private WithEvents DetectTask As Detector
 
 #Region "DB Maintainance"
     ''' <summary>
@@ -402,13 +402,13 @@ Partial Public Class MainForm
             New LocalTask.RaiseErrEventHandler(AddressOf Me.ErrorinThread)
 
         ' single thread to save files
-        Task2 = New SplitFasta
-        AddHandler Task2.UpdateSS, _
+        SplitTask = New SplitFasta
+        AddHandler SplitTask.UpdateSS, _
             New SplitFasta.UpdateSSEventHandler(AddressOf Me.UpdateSavingStatus)
 
         ' single thread to check congestion in graph
-        Task3 = New Detector
-        AddHandler Task3.DetectTimer, _
+        DetectTask = New Detector
+        AddHandler DetectTask.DetectTimer, _
             New Detector.DetectTimerEventHandler(AddressOf Me.DetectCongestion)
     End Sub
 
@@ -478,12 +478,12 @@ Partial Public Class MainForm
         nThread = 0
         numFinished = IO.Directory.GetFiles(jobdir & "\" & jobdir_xml).Length
         SearchControls(True)
-        Task2.seq = tbxSeq.Text
-        Task2.jobdir = jobdir
-        Task2.bsjfile = strFilename
-        Task2.fastaext = fastaext
-        Task2.jobdir_rid = jobdir_rid
-        splitThread = New Thread(AddressOf Task2.SplitMultiFasta)
+        SplitTask.seq = tbxSeq.Text
+        SplitTask.jobdir = jobdir
+        SplitTask.bsjfile = strFilename
+        SplitTask.fastaext = fastaext
+        SplitTask.jobdir_rid = jobdir_rid
+        splitThread = New Thread(AddressOf SplitTask.SplitMultiFasta)
         splitThread.IsBackground = True
         splitThread.Start()
     End Sub
@@ -719,7 +719,7 @@ Partial Public Class MainForm
 
     Private Sub DetectTimerEvent(ByVal sender As Object, ByVal e As EventArgs)
         If detThread Is Nothing OrElse Not detThread.IsAlive Then
-            detThread = New Thread(AddressOf Task3.SubmitDetector)
+            detThread = New Thread(AddressOf DetectTask.SubmitDetector)
             detThread.IsBackground = True
             detThread.Start()
         End If
