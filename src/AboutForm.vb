@@ -33,18 +33,18 @@ Public Class AboutForm
         CType(System.Attribute.GetCustomAttribute(System.Reflection.Assembly.GetExecutingAssembly, _
                                                   GetType(System.Reflection.AssemblyProductAttribute)), _
                                                   System.Reflection.AssemblyProductAttribute)
-        Dim AssemblyProductString As String = System.Convert.ToString(AssemblyProduct.Product)
+        Dim AssemblyProductString As String = AssemblyProduct.Product
         AssemblyDescription = _
 CType(System.Attribute.GetCustomAttribute(System.Reflection.Assembly.GetExecutingAssembly, _
                                           GetType(System.Reflection.AssemblyDescriptionAttribute)), _
                                           System.Reflection.AssemblyDescriptionAttribute)
-        Dim AssemblyDescriptionString As String = System.Convert.ToString(AssemblyDescription.Description)
+        Dim AssemblyDescriptionString As String = AssemblyDescription.Description
         lblVersion.Text = AssemblyProductString + " version " + AssemblyVersionString + " " + AssemblyDescriptionString
         AssemblyCopyright = _
         CType(System.Attribute.GetCustomAttribute(System.Reflection.Assembly.GetExecutingAssembly, _
                                                   GetType(System.Reflection.AssemblyCopyrightAttribute)), _
                                                   System.Reflection.AssemblyCopyrightAttribute)
-        Dim AssemblyCopyrightString As String = System.Convert.ToString(AssemblyCopyright.Copyright)
+        Dim AssemblyCopyrightString As String = AssemblyCopyright.Copyright
         lblCopyright.Text = AssemblyCopyrightString
         Dim lkey As RegistryKey
         ' Opened read-only. A missing key leaves the user label unchanged.

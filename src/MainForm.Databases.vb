@@ -314,8 +314,6 @@ Partial Public Class MainForm
 			"*.nsq")
 		Dim p As String
 		Dim ix As Integer
-		Dim patn As String
-		Dim rep As String
 		Dim output As String
 		Dim dnapath As String
 
@@ -330,11 +328,9 @@ Partial Public Class MainForm
 			ix = 0
 			For Each p In dnadbfiles
 				'retrieve filename from the fullpath (under Mono the folder ends in "/")
-				patn = ".nsq$"
-				rep = ""
 				output = _
 				System.Text.RegularExpressions.Regex. _
-				Replace(p, patn, rep)
+				Replace(p, ".nsq$", "")
 				dnapath = _
 				output. _
 				Substring(output.LastIndexOfAny(New Char() {"\"c, "/"c}) + 1)
@@ -351,11 +347,9 @@ Partial Public Class MainForm
 			ix = 0
 			For Each p In proteindbfiles
 				'retrieve filename from the fullpath (under Mono the folder ends in "/")
-				patn = ".psq$"
-				rep = ""
 				output = _
 				System.Text.RegularExpressions.Regex. _
-				Replace(p, patn, rep)
+				Replace(p, ".psq$", "")
 				proteinpath = _
 				output. _
 				Substring(output.LastIndexOfAny(New Char() {"\"c, "/"c}) + 1)

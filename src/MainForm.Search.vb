@@ -174,9 +174,9 @@ Partial Public Class MainForm
             ' Registry values may be DWORD or string. CType converts a numeric string, but a
             ' non-numeric one throws during construction.
             pMainFormX = CType(property_regkey.GetValue("MainFormX", _
-                CType(readapp.GetValue("MainForm.X", GetType(Int32)), Int32)), Int32)
+                readapp.GetValue("MainForm.X", GetType(Int32))), Int32)
             pMainFormY = CType(property_regkey.GetValue("MainFormY", _
-                CType(readapp.GetValue("MainForm.Y", GetType(Int32)), Int32)), Int32)
+                readapp.GetValue("MainForm.Y", GetType(Int32))), Int32)
         Else
             pMainFormX = CType(readapp.GetValue("MainForm.X", GetType(Int32)), Int32)
             pMainFormY = CType(readapp.GetValue("MainForm.Y", GetType(Int32)), Int32)
@@ -186,9 +186,9 @@ Partial Public Class MainForm
 
         If Not property_regkey Is Nothing Then
             pMainFormW = CType(property_regkey.GetValue("MainFormW", _
-                CType(readapp.GetValue("MainForm.W", GetType(Int32)), Int32)), Int32)
+                readapp.GetValue("MainForm.W", GetType(Int32))), Int32)
             pMainFormH = CType(property_regkey.GetValue("MainFormH", _
-                CType(readapp.GetValue("MainForm.H", GetType(Int32)), Int32)), Int32)
+                readapp.GetValue("MainForm.H", GetType(Int32))), Int32)
         Else
             pMainFormW = CType(readapp.GetValue("MainForm.W", GetType(Int32)), Int32)
             pMainFormH = CType(readapp.GetValue("MainForm.H", GetType(Int32)), Int32)
@@ -203,7 +203,7 @@ Partial Public Class MainForm
 
         If Not property_regkey Is Nothing Then
             pGraphH = CType(property_regkey.GetValue("pnlGraphH", _
-                CType(readapp.GetValue("pnlGraph.H", GetType(Int32)), Int32)), Int32)
+                readapp.GetValue("pnlGraph.H", GetType(Int32))), Int32)
         Else
             pGraphH = CType(readapp.GetValue("pnlGraph.H", GetType(Int32)), Int32)
         End If
@@ -213,7 +213,7 @@ Partial Public Class MainForm
 
         If Not property_regkey Is Nothing Then
             pMainFormMax = CType(property_regkey.GetValue("MainFormMax", _
-                CType(readapp.GetValue("MainForm.Max", GetType(Int32)), Int32)), Int32)
+                readapp.GetValue("MainForm.Max", GetType(Int32))), Int32)
         Else
             pMainFormMax = CType(readapp.GetValue("MainForm.Max", GetType(Int32)), Int32)
         End If
@@ -230,7 +230,7 @@ Partial Public Class MainForm
 
         If Not property_regkey Is Nothing Then
             pMaxQueue = CType(property_regkey.GetValue("maxQueue", _
-                CType(readapp.GetValue("maxQueue", GetType(Int32)), Int32)), Int32)
+                readapp.GetValue("maxQueue", GetType(Int32))), Int32)
         Else
             pMaxQueue = CType(readapp.GetValue("maxQueue", GetType(Int32)), Int32)
         End If
@@ -238,7 +238,7 @@ Partial Public Class MainForm
 
         If Not property_regkey Is Nothing Then
             pNumLaunch = CType(property_regkey.GetValue("NumLaunch", _
-                CType(readapp.GetValue("NumLaunch", GetType(Int32)), Int32)), Int32)
+                readapp.GetValue("NumLaunch", GetType(Int32))), Int32)
         Else
             pNumLaunch = CType(readapp.GetValue("NumLaunch", GetType(Int32)), Int32)
         End If
@@ -246,9 +246,9 @@ Partial Public Class MainForm
 
         If Not property_regkey Is Nothing Then
             pfastaFont = CType(property_regkey.GetValue("fastaFontface", _
-                CType(readapp.GetValue("fastaFont.face", GetType(String)), String)), String)
+                readapp.GetValue("fastaFont.face", GetType(String))), String)
             pfastaFontsize = CType(property_regkey.GetValue("fastaFontsize", _
-                CType(readapp.GetValue("fastaFont.size", GetType(Int32)), Int32)), Int32)
+                readapp.GetValue("fastaFont.size", GetType(Int32))), Int32)
         Else
             pfastaFont = CType(readapp.GetValue("fastaFont.face", GetType(String)), String)
             pfastaFontsize = CType(readapp.GetValue("fastaFont.size", GetType(Int32)), Int32)
@@ -258,9 +258,9 @@ Partial Public Class MainForm
 
         If Not property_regkey Is Nothing Then
             pgraphFont = CType(property_regkey.GetValue("graphFontface", _
-                CType(readapp.GetValue("graphFont.face", GetType(String)), String)), String)
+                readapp.GetValue("graphFont.face", GetType(String))), String)
             pgraphFontsize = CType(property_regkey.GetValue("graphFontsize", _
-                CType(readapp.GetValue("graphFont.size", GetType(Int32)), Int32)), Int32)
+                readapp.GetValue("graphFont.size", GetType(Int32))), Int32)
         Else
             pgraphFont = CType(readapp.GetValue("graphFont.face", GetType(String)), String)
             pgraphFontsize = CType(readapp.GetValue("graphFont.size", GetType(Int32)), Int32)
@@ -270,9 +270,9 @@ Partial Public Class MainForm
 
         If Not property_regkey Is Nothing Then
             ptableFont = CType(property_regkey.GetValue("tableFontface", _
-                CType(readapp.GetValue("tableFont.face", GetType(String)), String)), String)
+                readapp.GetValue("tableFont.face", GetType(String))), String)
             ptableFontsize = CType(property_regkey.GetValue("tableFontsize", _
-                CType(readapp.GetValue("tableFont.size", GetType(Int32)), Int32)), Int32)
+                readapp.GetValue("tableFont.size", GetType(Int32))), Int32)
         Else
             ptableFont = CType(readapp.GetValue("tableFont.face", GetType(String)), String)
             ptableFontsize = CType(readapp.GetValue("tableFont.size", GetType(Int32)), Int32)

@@ -91,7 +91,7 @@ Public Class SplitFasta
     Private Function GetDescLine() As String
 
         Dim fcount As Integer = 0
-        Dim line, tmp As String
+        Dim line As String
         Dim fbuffer As StringBuilder = New StringBuilder("")
 
         Dim mseq As StringReader = New StringReader(seq)
@@ -110,9 +110,7 @@ Public Class SplitFasta
         If fbuffer.ToString.Substring(0, 2) <> " 0" Then fbuffer.Insert(0, " 0")
         fbuffer.Append(" " & Convert.ToString(fcount))
 
-        tmp = fbuffer.ToString
-        tmp = LTrim(tmp)
-        Return tmp
+        Return LTrim(fbuffer.ToString)
 
     End Function
 
