@@ -38,7 +38,7 @@ Public Class OptionForm_EBI
 	Private Sub OptionForm_EBI_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 		Dim MF As MainForm = CType(Owner, MainForm)
 		Dim dbtype As Integer = MF.dbtype
-		If dbtype = 0 Then
+		If dbtype = MainForm.DbTypeEnum.dna Then
 			cbMatrix.Items.AddRange(DNAMatrix_EBI)
 			cbStrand.Items.AddRange(DNAStrand_EBI)
 			cbFilter.Items.AddRange(DNAFilter_EBI)
@@ -66,22 +66,22 @@ Public Class OptionForm_EBI
 	''' </summary>
 	Private Sub btnDefault_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDefault.Click
 		Dim dbtype As Int32 = CType(Owner, MainForm).dbtype
-		If dbtype = 0 Then
-			cbMatrix.SelectedItem = "default"
-			cbStrand.SelectedItem = "both"
-			cbFilter.SelectedItem = "dust"
+		If dbtype = MainForm.DbTypeEnum.dna Then
+			cbMatrix.SelectedItem = MainForm.default_DNAMatrix
+			cbStrand.SelectedItem = MainForm.default_DNAStrand
+			cbFilter.SelectedItem = MainForm.default_DNAFilter
 		Else
-			cbMatrix.SelectedItem = "blosum62"
-			cbStrand.SelectedItem = "none"
-			cbFilter.SelectedItem = "none"
+			cbMatrix.SelectedItem = MainForm.default_ProteinMatrix
+			cbStrand.SelectedItem = MainForm.default_ProteinStrand
+			cbFilter.SelectedItem = MainForm.default_ProteinFilter
 		End If
-		cbEXP.SelectedItem = CStr(10)
-		cbViewFilter.SelectedItem = "no"
-		cbSensitibity.SelectedItem = "normal"
-		cbStats.SelectedItem = "sump"
-		cbTop.SelectedItem = CStr(1)
-		cbScores.SelectedItem = CStr(100)
-		cbAlign.SelectedItem = CStr(50)
+		cbEXP.SelectedItem = CStr(MainForm.default_expthr)
+		cbViewFilter.SelectedItem = MainForm.default_viewfilter
+		cbSensitibity.SelectedItem = MainForm.default_sensitibity
+		cbStats.SelectedItem = MainForm.default_stats
+		cbTop.SelectedItem = CStr(MainForm.default_topcombo)
+		cbScores.SelectedItem = CStr(MainForm.default_scores)
+		cbAlign.SelectedItem = CStr(MainForm.default_align)
 	End Sub
 
 	''' <summary>

@@ -25,7 +25,7 @@ Public Class OptionForm_NCBI
 		txtTo.Text = CStr(MainForm.default_subto)
 		cbLimit.Text = MainForm.default_limit
 		cbExpect.Text = CStr(MainForm.default_expect)
-		If CType(Owner, MainForm).dbtype = 0 Then
+		If CType(Owner, MainForm).dbtype = MainForm.DbTypeEnum.dna Then
 			cbWordsize.Text = CStr(MainForm.default_wordsize_dna)
 		Else
 			cbWordsize.Text = CStr(MainForm.default_wordsize_p)

@@ -53,10 +53,8 @@ Public Class SubmitEBITask
         Dim data As String
 
 
-        Dim qcount As Integer
 
         myqueued = 0
-        qcount = 0
         myLineRID = ""
         myLineNum = ""
 
