@@ -59,7 +59,7 @@ Partial Public Class MainForm
                 numHsper_Hid(temp_hid) += 1
             End If
         Next
-        align_count = numHsper_Hid(0)
+        If HitId.Length > 0 Then align_count = numHsper_Hid(0)
         Dim sb As New StringBuilder("0 ")
         For i = 1 To HitId.Length - 1
             If align_count + numHsper_Hid(i) > white_QHeight Then
@@ -139,7 +139,7 @@ Partial Public Class MainForm
         graphdata = 0
         align_count = 0
         i = 0
-        While hsp(i).hitnum <> pageRangeArray(growPageNum).fromthis + 1
+        While i < HSPnumList.Count AndAlso hsp(i).hitnum <> pageRangeArray(growPageNum).fromthis + 1
             i += 1
         End While
         'Here is where the paging happens.
@@ -445,7 +445,7 @@ Partial Public Class MainForm
                 numHsper_Hid(temp_hid) += 1
             End If
         Next
-        align_count = numHsper_Hid(0)
+        If HitId.Length > 0 Then align_count = numHsper_Hid(0)
         Dim sb2 As New StringBuilder("0 ")
         For i = 1 To HitId.Length - 1
             If align_count + numHsper_Hid(i) > font_height Then

@@ -128,18 +128,33 @@ Public Class ResultsTests
         Dim started As DateTime = DateTime.Now.AddSeconds(-1)
         Dim printed As Func(Of Boolean) = Function() Directory.Exists(spool) AndAlso
                                                Directory.GetFiles(spool).Any(Function(p) File.GetLastWriteTime(p) > started)
+        Dim previewed As Integer
         Using d As New Driver
-            Searched(d, "print")
+            d.Trial()
+            SearchTests.Submit(d, SearchTests.Query("dna.fasta", 1, 10, 240, "q1") & ">none" & vbLf & "GCTAAAGACAATTACATAACATACACGTCAGCACGAAACTTGTTGGCCCAGTGTGAATCG" & vbLf,
+                               Function(f) f.radNCBI, "print")
+            d.Answer("Search is completed.", DialogResult.Yes)
             d.On(Of MainForm)(Sub(f) f.mnuFilePrint.PerformClick())
             d.On(Of Form)(Sub(f)
                               AddHandler Startup.BSForm.docToPrint.PrintPage, counter
                               Driver.All(Of Button)(f).Find(Function(b) b.Text = "OK").PerformClick()
                           End Sub)
+            ' The query with no hits: its graph page, empty, and its table page, with no rows.
+            d.On(Of MainForm)(Sub(f)
+                                  f.TrackBar1.Value = 1
+                                  f.mnuFilePreview.PerformClick()
+                              End Sub)
+            d.On(Of PrintPreviewDialog)(Sub(f)
+                                            previewed = Startup.BSForm.docToPrint.PrinterSettings.ToPage
+                                            f.Close()
+                                        End Sub)
             d.On(Of MainForm)(Sub(f) f.Close())
             Startup.Main(New String() {})
             Assert.True(d.Done, String.Join(" | ", d.Messages))
         End Using
-        Assert.Equal(2, pages)
+        Assert.Equal(2, previewed)
+        ' Two pages printed, one counting run before the preview, two pages previewed.
+        Assert.Equal(5, pages)
         For i As Integer = 1 To 50
             If printed() Then Exit For
             Threading.Thread.Sleep(200)
