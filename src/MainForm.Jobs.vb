@@ -659,8 +659,13 @@ Partial Public Class MainForm
             tbbPrint.Enabled = False
             tbbView.Enabled = False
             mnuJobView.Enabled = False
+            mnuFileExport.Enabled = False
+            mnuFilePreview.Enabled = False
+            mnuFilePrint.Enabled = False
             ' Removing a tab that is not shown does nothing, so this is safe for a job without
-            ' results.
+            ' results. The Data Input tab is shown first: Mono fails to remove the tab that holds
+            ' the focus.
+            TabControl1.SelectedTab = tpInput
             TabControl1.TabPages.Remove(tpResults)
             EverChanged = False
         End If
@@ -923,17 +928,18 @@ Partial Public Class MainForm
                 jobname = GetJobname()
 
                 Me.Text = jobname & " - BlastStation2"
+                ' A job saved under a new name starts with no results, whether or not the save
+                ' succeeded, and is written as pending.
+                jobCompleted = False
                 If SaveJobFiles() Then
                     ' The recent-jobs menu changes only when the files were written, and the job
                     ' counts as unchanged only then.
                     UpdateRecentJob(strFilename)
                     EverChanged = False
                 End If
-                ' A job saved under a new name starts with no results, whether or not the save
-                ' succeeded.
-                jobCompleted = False
                 tbbView.Enabled = False
                 mnuJobView.Enabled = False
+                TabControl1.SelectedTab = tpInput
                 TabControl1.TabPages.Remove(tpResults)
                 Call ClearResults()
             End If

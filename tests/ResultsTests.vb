@@ -27,7 +27,7 @@ Public Class ResultsTests
 
     <Fact>
     Public Sub NcbiResultsShowPerQueryAndReopen()
-        Dim shown, third, reopened As String
+        Dim shown, third, cleared, reopened, copy As String
         Dim bars As New List(Of Color)
         Using d As New Driver
             Searched(d, "three")
@@ -40,9 +40,21 @@ Public Class ResultsTests
                                   Next
                                   f.TrackBar1.Value = 2
                                   third = CStr(CType(f.DataGrid1.DataSource, DataTable).Rows(0)("Accession"))
+                                  ' New and Save As while a control on the Results tab has the focus.
+                                  f.TrackBar1.Focus()
                                   f.mnuFileNew.PerformClick()
+                                  cleared = f.TabControl1.TabPages.Count & "|" & f.mnuFileExport.Enabled & "|" & f.mnuFilePreview.Enabled & "|" & f.mnuFilePrint.Enabled
                                   f.mnuFileRec0.PerformClick()
                                   reopened = f.TabControl1.SelectedTab.Text & "|" & CType(f.DataGrid1.DataSource, DataTable).Rows.Count
+                                  f.DataGrid1.Focus()
+                                  f.mnuFileSaveAs.PerformClick()
+                              End Sub)
+            d.FileDialog(Function() Startup.BSForm.SaveFileDialog1, "copy")
+            ' A job saved under a new name reopens with no results, ready to be submitted.
+            d.On(Of MainForm)(Sub(f)
+                                  f.mnuFileNew.PerformClick()
+                                  f.mnuFileRec0.PerformClick()
+                                  copy = f.Text & "|" & f.TabControl1.TabPages.Count & "|" & f.btnSubmit_NCBI.Enabled
                                   f.Close()
                               End Sub)
             Startup.Main(New String() {})
@@ -59,7 +71,9 @@ Public Class ResultsTests
             Assert.Equal(legend(Math.Min(8, Math.Max(0, (pct - 20) \ 10))).ToArgb(), bars(k).ToArgb())
         Next
         Assert.Equal("XD000005", third)
+        Assert.Equal("1|False|False|False", cleared)
         Assert.Equal("Results|" & hits.Count, reopened)
+        Assert.Equal("copy - BlastStation2|1|True", copy)
     End Sub
 
     <Fact>

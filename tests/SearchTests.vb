@@ -59,12 +59,14 @@ Public Class SearchTests
         Using d As New Driver
             d.Trial()
             Submit(d, Query("protein.fasta", 3, 10, 150, "p1"), Function(f) f.radEBIWU, "ebi")
-            d.Answer("Search is completed.", DialogResult.No)
+            d.Answer("Search is completed.", DialogResult.Yes)
             d.On(Of MainForm)(Sub(f)
                                   text = File.ReadAllText(JobDir("ebi") & "OUTPUT/0.txt")
                                   xml = File.ReadAllText(JobDir("ebi") & "XML/0.xml")
                                   f.Matrix_EBI = "blosum30"
-                                  f.btnSubmit_NCBI.PerformClick()
+                                  ' Submitted again from the results shown, the table having the focus.
+                                  f.DataGrid1.Focus()
+                                  f.mnuJobSubmit.PerformClick()
                               End Sub)
             d.Answer("Search is done before.", DialogResult.Yes)
             d.Answer("Failed to retrieve search results." & vbCrLf & "This job is aborted.", DialogResult.OK)
