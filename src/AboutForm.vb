@@ -84,7 +84,7 @@ CType(System.Attribute.GetCustomAttribute(System.Reflection.Assembly.GetExecutin
         Me.LinkLabel1.LinkVisited = True
         ' Here's the code that sends the e-mail. The string is a URL, so 
         ' Windows automatically creates and sends an email.'
-        System.Diagnostics.Process.Start("mailto:support@product-help.example?subject=Questions")
+        MainForm.OpenDocument("mailto:support@product-help.example?subject=Questions")
     End Sub
 
 #End Region

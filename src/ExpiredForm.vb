@@ -14,6 +14,6 @@ Public Class ExpiredForm
 
     Private Sub btnBuy_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBuy.Click
         ' Opening the purchase page also closes the dialog with Cancel.
-        System.Diagnostics.Process.Start("http://www.vendor.example/en/purchase.html")
+        MainForm.OpenDocument("http://www.vendor.example/en/purchase.html")
     End Sub
 End Class

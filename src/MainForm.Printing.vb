@@ -591,7 +591,7 @@ Partial Public Class MainForm
     ''' Opens a web page or a document with the desktop's program. Mono's shell execute does not
     ''' hand them on to the desktop here, so xdg-open is asked directly when it fails.
     ''' </summary>
-    Private Sub OpenDocument(ByVal target As String)
+    Friend Shared Sub OpenDocument(ByVal target As String)
         Try
             System.Diagnostics.Process.Start(target)
         Catch ex As System.ComponentModel.Win32Exception

@@ -59,4 +59,23 @@ Public Class StartupTests
         Assert.Equal("", CStr(key.GetValue("User")))
     End Sub
 
+    <Fact>
+    Public Sub AboutSupportLinkOpensTheMailProgram()
+        Dim home As String = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
+        IO.File.WriteAllText(home & "/browser", "#!/bin/sh" & vbLf & "echo ""$1"" > """ & home & "/opened""" & vbLf)
+        Process.Start("chmod", "+x """ & home & "/browser""").WaitForExit()
+        Environment.SetEnvironmentVariable("BROWSER", home & "/browser")
+        Using d As New Driver
+            d.Trial()
+            d.On(Of MainForm)(Sub(f) f.mnuHelpAbout.PerformClick())
+            d.On(Of AboutForm)(Sub(f) f.LinkLabel1.GetType().GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
+                                   .Invoke(f.LinkLabel1, New Object() {EventArgs.Empty}))
+            d.When(Function() IO.File.Exists(home & "/opened"), Sub() Application.OpenForms.OfType(Of AboutForm)().First().Close())
+            d.On(Of MainForm)(Sub(f) f.Close())
+            Startup.Main(New String() {})
+            Assert.True(d.Done, String.Join(" | ", d.Messages))
+        End Using
+        Assert.Equal("mailto:support@product-help.example?subject=Questions", IO.File.ReadAllText(home & "/opened").Trim())
+    End Sub
+
 End Class
