@@ -1215,6 +1215,12 @@ Partial Public Class MainForm
         Qdesc = ""
         PictureBox1.Invalidate()
         PictureBox2.Invalidate()
+        ' The items that act on results go off with them, as ShowResults turned them on.
+        tbbPrint.Enabled = False
+        tbbView.Enabled = False
+        For Each item As MenuItem In New MenuItem() {mnuFileExport, mnuFilePreview, mnuFilePrint, mnuJobView}
+            item.Enabled = False
+        Next
     End Sub
 
     Private Function TrimRecentJobPath(ByVal n As Integer, ByVal path As String) As String

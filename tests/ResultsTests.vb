@@ -50,11 +50,12 @@ Public Class ResultsTests
                                   f.mnuFileSaveAs.PerformClick()
                               End Sub)
             d.FileDialog(Function() Startup.BSForm.SaveFileDialog1, "copy")
-            ' A job saved under a new name reopens with no results, ready to be submitted.
+            ' A job saved under a new name has no results to print, and reopens with none, ready to be submitted.
             d.On(Of MainForm)(Sub(f)
+                                  copy = f.mnuFilePreview.Enabled & "|"
                                   f.mnuFileNew.PerformClick()
                                   f.mnuFileRec0.PerformClick()
-                                  copy = f.Text & "|" & f.TabControl1.TabPages.Count & "|" & f.btnSubmit_NCBI.Enabled
+                                  copy &= f.Text & "|" & f.TabControl1.TabPages.Count & "|" & f.btnSubmit_NCBI.Enabled
                                   f.Close()
                               End Sub)
             Startup.Main(New String() {})
@@ -73,7 +74,7 @@ Public Class ResultsTests
         Assert.Equal("XD000005", third)
         Assert.Equal("1|False|False|False", cleared)
         Assert.Equal("Results|" & hits.Count, reopened)
-        Assert.Equal("copy - BlastStation2|1|True", copy)
+        Assert.Equal("False|copy - BlastStation2|1|True", copy)
     End Sub
 
     <Fact>
