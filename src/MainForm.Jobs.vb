@@ -656,17 +656,7 @@ Partial Public Class MainForm
             sbError.Text = ""
             sbMsg.Text = ""
             jobCompleted = False
-            tbbPrint.Enabled = False
-            tbbView.Enabled = False
-            mnuJobView.Enabled = False
-            mnuFileExport.Enabled = False
-            mnuFilePreview.Enabled = False
-            mnuFilePrint.Enabled = False
-            ' Removing a tab that is not shown does nothing, so this is safe for a job without
-            ' results. The Data Input tab is shown first: Mono fails to remove the tab that holds
-            ' the focus.
-            TabControl1.SelectedTab = tpInput
-            TabControl1.TabPages.Remove(tpResults)
+            ClearResults()
             EverChanged = False
         End If
     End Sub
@@ -937,10 +927,6 @@ Partial Public Class MainForm
                     UpdateRecentJob(strFilename)
                     EverChanged = False
                 End If
-                tbbView.Enabled = False
-                mnuJobView.Enabled = False
-                TabControl1.SelectedTab = tpInput
-                TabControl1.TabPages.Remove(tpResults)
                 Call ClearResults()
             End If
         End With
@@ -1202,7 +1188,16 @@ Partial Public Class MainForm
         End If
     End Sub
 
+    ''' <summary>
+    ''' Leaves the job with no results shown: the Results tab goes, and so do the results read and
+    ''' the items that act on them (ShowResults brings them back).
+    ''' </summary>
     Private Sub ClearResults()
+        ' Removing a tab that is not shown does nothing, so this is safe for a job without
+        ' results. The Data Input tab is shown first: Mono fails to remove the tab that holds
+        ' the focus.
+        TabControl1.SelectedTab = tpInput
+        TabControl1.TabPages.Remove(tpResults)
         alignTable = Nothing
         DataGrid1.DataSource = Nothing
         ReDim hsp(1)
@@ -1215,7 +1210,6 @@ Partial Public Class MainForm
         Qdesc = ""
         PictureBox1.Invalidate()
         PictureBox2.Invalidate()
-        ' The items that act on results go off with them, as ShowResults turned them on.
         tbbPrint.Enabled = False
         tbbView.Enabled = False
         For Each item As MenuItem In New MenuItem() {mnuFileExport, mnuFilePreview, mnuFilePrint, mnuJobView}

@@ -466,8 +466,6 @@ Partial Public Class MainForm
             If jobCompleted Then
                 jobCompleted = False
                 SaveJobFiles()
-                TabControl1.SelectedTab = tpInput
-                TabControl1.TabPages.Remove(tpResults)
                 ClearResults()
             End If
         End If
